@@ -1,0 +1,55 @@
+Partial Class frmMCResults
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox1 As Windows.Forms.GroupBox
+    Friend WithEvents lblMean As Windows.Forms.Label
+    Friend WithEvents lblStdev As Windows.Forms.Label
+    Friend WithEvents lblN As Windows.Forms.Label
+    Friend WithEvents lblMaximum As Windows.Forms.Label
+    Friend WithEvents lbl3rdQuartile As Windows.Forms.Label
+    Friend WithEvents lblKurtosis As Windows.Forms.Label
+    Friend WithEvents lbl1stQuartile As Windows.Forms.Label
+    Friend WithEvents lblMedian As Windows.Forms.Label
+    Friend WithEvents lblSkewness As Windows.Forms.Label
+    Friend WithEvents lblVariance As Windows.Forms.Label
+    Friend WithEvents lblMinimum As Windows.Forms.Label
+    Friend WithEvents Label1 As Windows.Forms.Label
+    Friend WithEvents Label3 As Windows.Forms.Label
+    Friend WithEvents Label9 As Windows.Forms.Label
+    Friend WithEvents Label10 As Windows.Forms.Label
+    Friend WithEvents Label5 As Windows.Forms.Label
+    Friend WithEvents Label8 As Windows.Forms.Label
+    Friend WithEvents Label11 As Windows.Forms.Label
+    Friend WithEvents Label6 As Windows.Forms.Label
+    Friend WithEvents Label2 As Windows.Forms.Label
+    Friend WithEvents Label12 As Windows.Forms.Label
+    Friend WithEvents Label7 As Windows.Forms.Label
+    Friend WithEvents Label4 As Windows.Forms.Label
+    Friend WithEvents lblUpperBound90 As Windows.Forms.Label
+    Friend WithEvents lblLowerBound90 As Windows.Forms.Label
+    Friend WithEvents lblUpperBound99 As Windows.Forms.Label
+    Friend WithEvents lblLowerBound99 As Windows.Forms.Label
+    Friend WithEvents Label21 As Windows.Forms.Label
+    Friend WithEvents lblUpperBound95 As Windows.Forms.Label
+    Friend WithEvents lblLowerBound95 As Windows.Forms.Label
+    Friend WithEvents Label18 As Windows.Forms.Label
+    Friend WithEvents Label13 As Windows.Forms.Label
+    Friend WithEvents lblAD As Windows.Forms.Label
+    Friend WithEvents lblPvalue As Windows.Forms.Label
+    Friend WithEvents Label15 As Windows.Forms.Label
+    Friend WithEvents Label16 As Windows.Forms.Label
+    Friend WithEvents GroupBox2 As Windows.Forms.GroupBox
+    Friend WithEvents GroupBox3 As Windows.Forms.GroupBox
+    Friend WithEvents Label24 As Windows.Forms.Label
+    Friend WithEvents lblTarget As Windows.Forms.Label
+    Friend WithEvents lblUSL As Windows.Forms.Label
+    Friend WithEvents Label27 As Windows.Forms.Label
+    Friend WithEvents Label28 As Windows.Forms.Label
+    Friend WithEvents lblCp As Windows.Forms.Label
+    Friend WithEvents lblCpk As Windows.Forms.Label
+    Friend WithEvents lblDPMOtotal As Windows.Forms.Label
+    Friend WithEvents lblDPMOLSL As Windows.Forms.Label
+    Friend WithEvents lblDPMOUSL As Windows.Forms.Label
+    Friend WithEvents Label42 As Windows.Forms.Label
+    Friend WithEvents Label43 As Windows.Forms.Label
+End Class
