@@ -481,6 +481,175 @@ Partial Public Class Super2d3dGraph
 #End Region
 
 
+    ''' <summary>
+    ''' Comprueba que se han dado valores a todas las variables necesarias.  
+    '''
+    ''' Por ejemplo, cuando generamos un gráfico y se llama a la rutina de generación de gráfico, se pueden generar errores arbitrarios debido 
+    ''' a que no se han dado valores a variables esenciales, como por ejemplo los colores, tamaños de líneas y estilos.
+    '''
+    ''' Esta rutina provee de valores válidos a las variables necesarias en caso de haber reconocido ciertos errores, y asignar por ejemplo 
+    ''' valores por defecto con el fin de evitar errores arbitrarios.
+    '''
+    ''' </summary>
+    <Description("Verifica que se han proporcionado todos los valores adecuados")> _
+    Public Sub ValidateParameters()
+
+        ' Any exception is swallowed, so padding may stop partway with later arrays left short.
+        Try
+            Dim lngNumColors As Integer    'Number of series
+            Dim lngNumX As Integer
+            Dim lngNumY As Integer
+
+            ' With no series all counts are 0 and nothing gets padded.
+            If Not IsArray(m_arrSeries) Then
+                lngNumY = 0
+                lngNumX = 0
+            Else
+                lngNumY = m_arrSeries.Length
+                lngNumX = m_arrSeries(0).Count
+            End If
+
+            'Getting the number of series depending of the exhibition style
+            If m_lngStyle = STYLE2D3D.STYLE2D_DOUGHNUT Or _
+            m_lngStyle = STYLE2D3D.STYLE2D_PIE Or _
+            m_lngStyle = STYLE2D3D.STYLE3D_DOUGHNUT Or _
+            m_lngStyle = STYLE2D3D.STYLE3D_PIE Then
+                ' Pie styles colour each item and all others colour each series. Colour, fill and
+                ' line arrays are sized by this count, while legends and pictures follow the
+                ' series count.
+                lngNumColors = lngNumX
+            Else
+                lngNumColors = lngNumY
+            End If
+
+            'Getting the number of items in the series
+            Dim lngCurrentSize As Integer
+            If Not IsArray(m_arrItemsLegend) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrItemsLegend.Length
+            End If
+            If lngCurrentSize < lngNumX Then
+                ' ReDim takes an upper bound, so the array ends with lngNumX + 1 slots. The loop
+                ' fills up to lngNumX - 1 and the extra slot stays Nothing, so a later call with
+                ' the same count pads nothing.
+                ReDim Preserve m_arrItemsLegend(lngNumX)
+                Do While lngCurrentSize < lngNumX
+                    ' Default names are zero-based: "Item 0", "Item 1" and so on.
+                    m_arrItemsLegend(lngCurrentSize) = "Item " & lngCurrentSize
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
+            'Getting the number of items in the series
+            If Not IsArray(m_arrItemsHighlight) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrItemsHighlight.Length
+            End If
+            If lngCurrentSize < lngNumX Then
+                ReDim Preserve m_arrItemsHighlight(lngNumX)
+                Do While lngCurrentSize < lngNumX
+                    m_arrItemsHighlight(lngCurrentSize) = ""
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
+
+            'Getting the number of colors in the series
+            If Not IsArray(m_arrSeriesColor) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrSeriesColor.Length
+            End If
+            If lngCurrentSize < lngNumColors Then
+                ReDim Preserve m_arrSeriesColor(lngNumColors)
+                Do While lngCurrentSize < lngNumColors
+                    ' Only missing slots get random colours. Colours already set are kept, and
+                    ' longer arrays are never trimmed.
+                    m_arrSeriesColor(lngCurrentSize) = Color.FromArgb(255, Rnd() * 255, Rnd() * 255, Rnd() * 255)
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
+            'Getting the number of colors in the series
+            If Not IsArray(m_arrSeriesFillStyle) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrSeriesFillStyle.Length
+            End If
+            If lngCurrentSize < lngNumColors Then
+                ReDim Preserve m_arrSeriesFillStyle(lngNumColors)
+                Do While lngCurrentSize < lngNumColors
+                    ' Alpha 0 makes default fill brushes fully transparent.
+                    m_arrSeriesFillStyle(lngCurrentSize) = New SolidBrush(Color.FromArgb(0, Rnd() * 255, Rnd() * 255, Rnd() * 255))
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
+            'Getting the number of colors in the series
+            If Not IsArray(m_arrSeriesLineStyle) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrSeriesLineStyle.Length
+            End If
+            If lngCurrentSize < lngNumColors Then
+                ReDim Preserve m_arrSeriesLineStyle(lngNumColors)
+                Dim objPen As Pen
+                Do While lngCurrentSize < lngNumColors
+                    objPen = New Pen(Color.FromArgb(255, Rnd() * 255, Rnd() * 255, Rnd() * 255), 3)
+                    ' Rnd is below 1, so this yields 0 to 3.
+                    Select Case Int(Rnd() * 4)
+                        Case 0
+                            objPen.DashStyle = Drawing2D.DashStyle.Dash
+                        Case 1
+                            objPen.DashStyle = Drawing2D.DashStyle.Dot
+                        Case 2
+                            objPen.DashStyle = Drawing2D.DashStyle.DashDotDot
+                        Case 3
+                            objPen.DashStyle = Drawing2D.DashStyle.DashDot
+                        Case 4
+                            objPen.DashStyle = Drawing2D.DashStyle.Dash
+                    End Select
+                    m_arrSeriesLineStyle(lngCurrentSize) = objPen
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
+            'Getting the number of legends in the series
+            If Not IsArray(m_arrSeriesLegend) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrSeriesLegend.Length
+            End If
+            If lngCurrentSize < lngNumY Then
+                ReDim Preserve m_arrSeriesLegend(lngNumY)
+                Do While lngCurrentSize < lngNumY
+                    m_arrSeriesLegend(lngCurrentSize) = "Legend " & lngCurrentSize
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
+            'Getting the number of pictures in the series
+            If Not IsArray(m_arrSeriesPictures) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrSeriesPictures.Length
+            End If
+            If lngCurrentSize < lngNumY Then
+                ReDim Preserve m_arrSeriesPictures(lngNumY)
+                Do While lngCurrentSize < lngNumY
+                    ' Missing pictures get a blank 10x10 bitmap.
+                    m_arrSeriesPictures(lngCurrentSize) = New Bitmap(10, 10)
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
+        Catch expErr As Exception
+
+        End Try
+    End Sub
+
 #Region "Composite"
 
     ''' <summary>

@@ -840,6 +840,247 @@ Partial Public Class Super2d3dGraph
         End If
     End Sub
 
+    ''' <summary>
+    ''' Expects "min,max", for example "-500,1500", which gives a minimum of -500 and a maximum of
+    ''' 1500. Cancel returns an empty string, which has no comma, so the scale and mode stay as they
+    ''' were.
+    ''' </summary>
+    Private Sub ContextMenu_XAxisScaleFixed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for X-axis", XAxisScaleMinimum & "," & XAxisScaleMaximum)
+        Else
+            S = InputBox("Introduzca los valores mínimo y máximo separados por una coma (ejemplo: -500,1500):", "Especificar escala para eje X", XAxisScaleMinimum & "," & XAxisScaleMaximum)
+        End If
+        If S.IndexOf(",") >= 0 Then
+            ' Only the first two parts are used; anything after a second comma is ignored. With
+            ' Option Strict Off, each text part is converted implicitly to the property's type on
+            ' assignment.
+            Dim Parts() As String = S.Split(",")
+            XAxisScaleMinimum = Parts(0)
+            XAxisScaleMaximum = Parts(1)
+            ' Fixed mode is switched on only after both limits have been assigned.
+            XAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
+        End If
+    End Sub
+
+    Private Sub ContextMenu_YAxisScaleAutomatic_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC
+    End Sub
+
+    ''' <summary>
+    ''' Same "min,max" rules as the X-axis handler: for example, "-500,1500" gives a minimum of -500
+    ''' and a maximum of 1500. Input without a comma, including Cancel, changes nothing.
+    ''' </summary>
+    Private Sub ContextMenu_YAxisScaleFixed_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter minimum and maximum values separated by a comma (eg: -500,1500):", "Specify scale for Y-axis", YAxisScaleMinimum & "," & YAxisScaleMaximum)
+        Else
+            S = InputBox("Introduzca los valores mínimo y máximo separados por una coma (ejemplo, -500,1500):", "Especificar escala para eje Y", YAxisScaleMinimum & "," & YAxisScaleMaximum)
+        End If
+        If S.IndexOf(",") >= 0 Then
+            Dim Parts() As String = S.Split(",")
+            YAxisScaleMinimum = Parts(0)
+            YAxisScaleMaximum = Parts(1)
+            YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
+        End If
+    End Sub
+
+
+
+    Private Sub ContextMenu_CastShadows_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        CastShadows = Not CastShadows
+    End Sub
+
+    Private Sub ContextMenu_ToggleColoredShadows_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShadowColored = Not ShadowColored
+    End Sub
+
+    Private Sub ContextMenu_ToggleShadowsSmooth_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShadowSmooth = Not ShadowSmooth
+    End Sub
+
+    ''' <summary>
+    ''' Sets rather than toggles. Together with ContextMenu_GradientFill_Click, two menu items drive
+    ''' the one ShowSolidColors flag.
+    ''' </summary>
+    Private Sub ContextMenu_SolidColors_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShowSolidColors = True
+    End Sub
+
+    Private Sub ContextMenu_GradientFill_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShowSolidColors = False
+    End Sub
+
+    Private Sub ContextMenu_3dSurface_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShowSurface = Not ShowSurface
+    End Sub
+
+    Private Sub ContextMenu_WallStyle_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String = CType(sender, MenuItem).Text
+        If S = "Hidden" Or S = "Ocultas" Then
+            WallStyle = STYLEWALLS.STYLEWALLS_NOWALLS
+        ElseIf S = "Wire box" Or S = "Alambre" Then
+            WallStyle = STYLEWALLS.STYLEWALLS_BOXED
+        ElseIf S = "Visible" Or S = "Visibles" Then
+            WallStyle = STYLEWALLS.STYLEWALLS_VISIBLE
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The file filter is the same in both languages. CheckFileExists rejects names of files that
+    ''' do not exist before the dialog returns OK.
+    ''' </summary>
+    Private Sub ContextMenu_GridBackgroundImage_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim objDialogOpen As OpenFileDialog = New OpenFileDialog()
+        objDialogOpen.Filter = "Pictures (*.gif,*.jpg,*.png,*.bmp,*.tif)|*.gif;*.jpg;*.png;*.bmp;*.tif"
+        objDialogOpen.CheckFileExists = True
+        If objDialogOpen.ShowDialog() = DialogResult.OK Then
+            ' Set only when the dialog returns OK. Cancel keeps the current background image.
+            GridBackgroundImage = System.Drawing.Image.FromFile(objDialogOpen.FileName())
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The 0-100 range is only stated in the prompt. This handler passes any numeric text on to the
+    ''' property.
+    ''' </summary>
+    Private Sub ContextMenu_GridBackgroundImageTransparency_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter the transparency percentage of image (0-100)", "Specify transparency percentage for grid's background image", GridBackgroundImageTransparency)
+        Else
+            S = InputBox("Introduzca el porcentaje de transparencia para la imagen de fondo de la rejilla (0-100)", "Especificar transparencia de imagen", GridBackgroundImageTransparency)
+        End If
+        If IsNumeric(S) Then GridBackgroundImageTransparency = S
+    End Sub
+
+    ''' <summary>
+    ''' Captions are compared literally. The Spanish text "Gradente vertical" is what the matching
+    ''' menu item must show for the gradient style to be chosen.
+    ''' </summary>
+    Private Sub ContextMenu_GridStyle_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String = CType(sender, MenuItem).Text
+        If S = "Transparent" Or S = "Transparente" Then
+            WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_TRANSPARENT
+        ElseIf S = "Bands pattern" Or S = "Bandas" Then
+            WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_BANDS
+        ElseIf S = "Chess pattern" Or S = "Efecto ajedrez" Then
+            WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_CHESS
+        ElseIf S = "Vertical gradient" Or S = "Gradente vertical" Then
+            WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_GRADIENT
+        ElseIf S = "Vertical gradient (inverted)" Or S = "Gradiente vertical (invertido)" Then
+            WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_GRADIENT_INVERTED
+        End If
+    End Sub
+
+    Private Sub ContextMenu_PointStyle_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String = CType(sender, MenuItem).Text
+        If S = "Circles" Or S = "Círculos" Then
+            PointStyle = STYLEPOINT.STYLEPOINT_CIRCLE
+        ElseIf S = "Squares" Or S = "Cuadrados" Then
+            PointStyle = STYLEPOINT.STYLEPOINT_RECTANGLE
+        ElseIf S = "Triangles" Or S = "Triángulos" Then
+            PointStyle = STYLEPOINT.STYLEPOINT_TRIANGLE
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Any numeric text, including negatives and decimals, reaches SlantX. Non-numeric input and
+    ''' Cancel leave it unchanged.
+    ''' </summary>
+    Private Sub ContextMenu_SlantX_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter the slant X factor", "Specify X rotation for chart", SlantX)
+        Else
+            S = InputBox("Introduzca el factor de rotación X", "Especificar rotación X", SlantX)
+        End If
+        If IsNumeric(S) Then SlantX = S
+    End Sub
+
+    ''' <summary>
+    ''' The prompt's default comes from the backing field m_intShadowOffset. The new value is
+    ''' assigned through the ShadowOffset property.
+    ''' </summary>
+    Private Sub ContextMenu_ShadowsDistance_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter the distance of the shadow", "Shadow distance", m_intShadowOffset)
+        Else
+            S = InputBox("Introduzca la distancia de la sombra", "Distancia de sombra", m_intShadowOffset)
+        End If
+        If IsNumeric(S) Then ShadowOffset = S
+    End Sub
+
+    Private Sub ContextMenu_SlantY_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter the slant Y factor", "Specify Y rotation for chart", SlantY)
+        Else
+            S = InputBox("Introduzca el factor de rotación Y", "Especificar rotación Y", SlantY)
+        End If
+        If IsNumeric(S) Then SlantY = S
+    End Sub
+
+    Private Sub ContextMenu_Thickness_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter thickness for cylinder and column charts (only 3D)", "Specify grosor", Thickness)
+        Else
+            S = InputBox("Introduzca el grosor para las gráficas de cilindros y columnas (3D)", "Especificar grosor", Thickness)
+        End If
+        If IsNumeric(S) Then Thickness = S
+    End Sub
+
+    Private Sub ContextMenu_Depth_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter depth for doughnut and pie charts (only 3D)", "Specify depth", Thickness)
+        Else
+            S = InputBox("Introduzca la profundidad para las gráficas tarta y doughnut (sólo 3D)", "Especificar profundidad", Thickness)
+        End If
+        If IsNumeric(S) Then Depth = S
+    End Sub
+
+    ''' <summary>
+    ''' The 5-95 range comes from the prompt only. Any numeric input is handed to HoleSize as is.
+    ''' </summary>
+    Private Sub ContextMenu_HoleSize_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter size of hole for doughnut charts as a percentage (5-95)", "Specify hole size", HoleSize)
+        Else
+            S = InputBox("Introduzca el tamaño en porcentage del agujero central para las gráficas doughnut (5-95)", "Especificar tamaño del agujero central", HoleSize)
+        End If
+        If IsNumeric(S) Then HoleSize = S
+    End Sub
+
+    ''' <summary>
+    ''' The dialog is pre-filled from m_intMarginTop, but the new value goes through MarginTop. The
+    ''' bottom and right margin handlers follow the same pattern.
+    ''' </summary>
+    Private Sub ContextMenu_TopMargin_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter height of top margin (in pixels):", "Change top margin", m_intMarginTop)
+        Else
+            S = InputBox("Introduzca el tamaño en pixels del margen superior:", "Cambiar el tamaño del margen superior", m_intMarginTop)
+        End If
+        If IsNumeric(S) Then MarginTop = S
+    End Sub
+
+    Private Sub ContextMenu_BottomMargin_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim S As String
+        If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
+            S = InputBox("Enter height of bottom margin (in pixels):", "Change bottom margin", m_intMarginBottom)
+        Else
+            S = InputBox("Introduzca el tamaño en pixels del margen inferior:", "Cambiar el tamaño del margen inferior", m_intMarginBottom)
+        End If
+        If IsNumeric(S) Then MarginBottom = S
+    End Sub
+
     'Gett subchart where the event was triggered
     Private Function ContextMenu_SelectChart() As Integer
         Dim Total As Integer

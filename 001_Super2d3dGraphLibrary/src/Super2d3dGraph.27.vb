@@ -271,7 +271,7 @@ Partial Public Class Super2d3dGraph
 
   End Sub
 
-  Private Sub Super2D3dGraph_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+  Private Sub Super2D3dGraph_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
     Static ChartInMove As Boolean
 
     Dim blnStore As Boolean
@@ -506,7 +506,7 @@ Partial Public Class Super2d3dGraph
 
   End Sub
 
-  Private Sub Super2DGraph_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub Super2DGraph_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
 
     m_RefreshGraph(True)
 

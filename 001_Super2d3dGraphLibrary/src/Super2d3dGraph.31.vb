@@ -244,6 +244,7 @@ Partial Public Class Super2d3dGraph
     End Class
 
     Public Delegate Sub AfterPaintEventHandler(ByVal g As CustomGraphics)
+    Public Delegate Sub BeforeEndPaintEventHandler(ByVal g As Graphics)
     Public Delegate Sub BeginPaintEventHandler(ByVal g As CustomGraphics)
 
     Private Enum LICENSE_LEVEL As Integer

@@ -25,7 +25,10 @@ Partial Public Class Super2d3dGraph
         'Creazione della pagina
         Dim page As PDFExport.Pdf.PdfPage = document.AddPage()
 
-        Dim xImage As PDFExport.Drawing.XImage = PDFExport.Drawing.XImage.FromGdiPlusImage(Image)
+        ' PDFsharp's core build has no FromGdiPlusImage: the image goes in as a PNG stream.
+        Dim imageStream As New System.IO.MemoryStream()
+        Image.Save(imageStream, System.Drawing.Imaging.ImageFormat.Png)
+        Dim xImage As PDFExport.Drawing.XImage = PDFExport.Drawing.XImage.FromStream(imageStream)
         Dim gfxPdf As PDFExport.Drawing.XGraphics = PDFExport.Drawing.XGraphics.FromPdfPage(page)
 
         Dim left As Integer
@@ -42,22 +45,22 @@ Partial Public Class Super2d3dGraph
             ' capped it is recomputed so the narrower image is centred along the page height.
             margin_ = margin
             'calculation of width considering proprtions
-            width_ = Math.Max(page.Height - margin_ * 2, 100)
+            width_ = Math.Max(page.Height.Point - margin_ * 2, 100)
             'calculation of height considering proprtions
             height_ = Image.Height * width_ / Image.Width
             'if height too big then adapt width again and center graph horizontally
-            If (height_) > page.Width - (margin * 2) Then
+            If (height_) > page.Width.Point - (margin * 2) Then
                 ' The image is too tall for the space across the page. The height is capped and
                 ' the width is shrunk by the same ratio, so the aspect ratio is kept.
-                height_ = page.Width - (margin * 2)
+                height_ = page.Width.Point - (margin * 2)
                 width_ = Image.Width * height_ / Image.Height
                 ' Vertical alignment adjustment
-                margin_ = page.Height / 2 - width_ / 2
+                margin_ = page.Height.Point / 2 - width_ / 2
             End If
 
             'translation of margin ordinate	
-            If center Or height_ > page.Width - (margin * 2) Then
-                left = page.Width \ 2 - height_ \ 2
+            If center Or height_ > page.Width.Point - (margin * 2) Then
+                left = page.Width.Point \ 2 - height_ \ 2
             Else
                 left = margin
             End If
@@ -69,24 +72,24 @@ Partial Public Class Super2d3dGraph
             ' position of the image.
             margin_ = margin
             'calculation of width considering proprtions
-            width_ = Math.Max(page.Width - margin_ * 2, 100)
+            width_ = Math.Max(page.Width.Point - margin_ * 2, 100)
 
             'calculation of height considering proprtions
             height_ = Image.Height * width_ / Image.Width
             'if height too big then adapt width again and center graph horizontally
-            If (height_) > page.Height - (margin * 2) Then
+            If (height_) > page.Height.Point - (margin * 2) Then
                 ' Same cap as in landscape: the height is limited to the printable height and the
                 ' width is scaled to match, then the narrower image is centred horizontally.
-                height_ = page.Height - (margin * 2)
+                height_ = page.Height.Point - (margin * 2)
                 width_ = Image.Width * height_ / Image.Height
                 ' Vertical alignment adjustment
-                margin_ = page.Width / 2 - width_ / 2
+                margin_ = page.Width.Point / 2 - width_ / 2
             End If
 
-            If center Or height_ > page.Height - (margin * 2) Then
+            If center Or height_ > page.Height.Point - (margin * 2) Then
                 ' Centres the image vertically on the page. Otherwise the top edge sits at the
                 ' margin.
-                left = page.Height \ 2 - height_ \ 2
+                left = page.Height.Point \ 2 - height_ \ 2
             Else
                 left = margin
             End If

@@ -20,47 +20,208 @@ Partial Public Class Super2d3dGraph
     ''' Menu captions for the chart styles in English; names holds the list that menu clicks are
     ''' looked up in.
     ''' </summary>
-    Private names_English() As String
+    Private names_English() As String = New String() { _
+    "2D Bars",
+    "2D Stacked Bars (proportional)",
+    "2D Stacked Bars (fixed)",
+    "2D Lines",
+    "2D Points",
+    "2D Pie",
+    "2D Stacked Area",
+    "2D CandleStick",
+    "2D High-Low-Close",
+    "2D High-Low",
+    "2D Splines",
+    "2D Scatter",
+    "2D Bubbles",
+    "2D Pyramids",
+    "2D Pictures",
+    "2D Doughnut",
+    "2D Cylinders",
+    "2D Rounded Bars",
+    "2D Horizontal Bars",
+    "3D Stacked Bars",
+    "3D Lines",
+    "3D Stacked Area",
+    "3D Columns",
+    "3D Pie",
+    "3D Doughnut",
+    "3D Cylinders",
+    "3D Splines",
+    "3D Spline Area",
+    "3D Spline Stacked Area",
+    "3D Stacked Bar",
+    "3D Stacked Columns"}
 
-    Private names_Spanish() As String
+    Private names_Spanish() As String = New String() { _
+        "2D Barras",
+        "2D Barras apiladas (proporcional)",
+        "2D Barras apiladas (fijo)",
+        "2D Líneas",
+        "2D Puntos",
+        "2D Tarta",
+        "2D Área acumulada",
+        "2D CandleStick",
+        "2D Máximo-Mínimo-Cierre",
+        "2D Máximo-Mínimo",
+        "2D Curvas",
+        "2D Disperso",
+        "2D Burbujas",
+        "2D Pirámides",
+        "2D Imágenes",
+        "2D Doughnut",
+        "2D Cilindros",
+        "2D Barras redondeadas",
+        "2D Barras horizontales",
+        "3D Barras acumuladas",
+        "3D Líneas",
+        "3D Área acumulada",
+        "3D Columnas",
+        "3D Tarta",
+        "3D Doughnut",
+        "3D Cilindros",
+        "3D Curvas",
+        "3D Áreas curvas",
+        "3D Áreas curvas acumuladas",
+        "3D Barras apiladas",
+        "3D Columnas apiladas"}
 
     ''' <summary>
     ''' Chart style captions looked up by menu text; position i here must match position i in
     ''' values.
     ''' </summary>
-    Private names() As String
+    Private names() As String = names_English
 
     ''' <summary>
     ''' Chart styles in the same order as names, so a caption's index in names gives its style here.
     ''' </summary>
-    Private values() As STYLE2D3D
-    Private chartDimensions() As Integer
+    Private values() As STYLE2D3D = New STYLE2D3D() {
+        STYLE2D3D.STYLE2D_BAR,
+        STYLE2D3D.STYLE2D_ACUM,
+        STYLE2D3D.STYLE2D_ACUM_FIXED,
+        STYLE2D3D.STYLE2D_LINE,
+        STYLE2D3D.STYLE2D_POINT,
+        STYLE2D3D.STYLE2D_PIE,
+        STYLE2D3D.STYLE2D_STACKED_AREA,
+        STYLE2D3D.STYLE2D_CANDLESTICK,
+        STYLE2D3D.STYLE2D_HIGHLOWCLOSE,
+        STYLE2D3D.STYLE2D_HIGHLOW,
+        STYLE2D3D.STYLE2D_SPLINE,
+        STYLE2D3D.STYLE2D_SCATTER,
+        STYLE2D3D.STYLE2D_BUBBLE,
+        STYLE2D3D.STYLE2D_PYRAMID,
+        STYLE2D3D.STYLE2D_PICTURES,
+        STYLE2D3D.STYLE2D_DOUGHNUT,
+        STYLE2D3D.STYLE2D_CYLINDER,
+        STYLE2D3D.STYLE2D_ROUNDED_BAR,
+        STYLE2D3D.STYLE2D_HORIZONTAL_BAR,
+        STYLE2D3D.STYLE3D_ACUM_BAR,
+        STYLE2D3D.STYLE3D_LINE,
+        STYLE2D3D.STYLE3D_STACKED_AREA,
+        STYLE2D3D.STYLE3D_COLUMN,
+        STYLE2D3D.STYLE3D_PIE,
+        STYLE2D3D.STYLE3D_DOUGHNUT,
+        STYLE2D3D.STYLE3D_CYLINDER,
+        STYLE2D3D.STYLE3D_SPLINE,
+        STYLE2D3D.STYLE3D_SPLINE_AREA,
+        STYLE2D3D.STYLE3D_SPLINE_STACKED_AREA,
+        STYLE2D3D.STYLE3D_STACKED_BAR,
+        STYLE2D3D.STYLE3D_STACKED_COLUMN
+        }
+    Private chartDimensions() As Integer = New Integer() {
+        1, ' bars are 2d charts
+        1, ' stacked bars are 2d charts
+        1, ' stacked bars are 2d charts
+        1, ' lines are 2d charts
+        1, ' points are 2d charts
+        1, ' pie is a 2d chart
+        1, ' stacked area is a 2d chart
+        4, ' candlestick is a 4d chart
+        3, ' high-low-close is a 3d chart
+        2, ' high-low is a 2d chart
+        1, ' spline is a 2d chart
+        2, ' scatter is a 2d chart
+        3, ' bubble is a 3d chart
+        1, ' pyramid is a 2d chart
+        1, ' pictures is a 2d chart
+        1, ' doughnut is a 2d chart
+        1, ' cylinder is a 2d chart
+        1, ' rounded bar is a 2d chart
+        1, ' horizontal bar is a 2d chart
+        1, ' 3d acum bar is a 2d chart
+        1, ' 3d line is a 2d chart
+        1, ' 3d acum area is a 1d chart
+        1, ' 3d bar is a 1d chart
+        1, ' 3d pie is a 1d chart
+        1, ' 3d doughnut is a 1d chart
+        1, ' 3d cilinder is a 1d chart
+        1, ' 3d spline is a 1d chart
+        1, ' 3d spline area is a 1d chart
+        1, ' 3d spline stacked area is a 1d chart
+        1, ' 3d stacked bar is a 1d chart
+        1'stacked column
+    }
 
     ''' <summary>
     ''' Captions for the extra calculations in English; additionalCalculations holds the list that
     ''' clicks are matched against.
     ''' </summary>
-    Private additionalCalculations_English() As String
+    Private additionalCalculations_English() As String = New String() {
+        "None",
+        "Average",
+        "Average (spline)",
+        "Maximum",
+        "Maximum (spline)",
+        "Pareto"}
 
-    Private additionalCalculations_Spanish() As String
-    Private additionalCalculations() As String
+    Private additionalCalculations_Spanish() As String = New String() {
+        "Ninguno",
+        "Media",
+        "Media (spline)",
+        "Maximo",
+        "Maximo (spline)",
+        "Pareto"}
+    Private additionalCalculations() As String = additionalCalculations_English
     ''' <summary>
     ''' Calculations in the same order as additionalCalculations; the two arrays are indexed
     ''' together.
     ''' </summary>
-    Private additionalCalculations_Values() As CALCULATION
+    Private additionalCalculations_Values() As CALCULATION = New CALCULATION() {
+        CALCULATION.CALCULATION_NONE,
+        CALCULATION.CALCULATION_AVERAGE,
+        CALCULATION.CALCULATION_AVERAGE_SPLINE,
+        CALCULATION.CALCULATION_TOP_LINE,
+        CALCULATION.CALCULATION_TOP_SPLINE,
+        CALCULATION.CALCULATION_PARETO
+        }
 
-    Private backgroundStyles_English() As String
+    Private backgroundStyles_English() As String = New String() {
+        "Solid color",
+        "Gradient fill",
+        "Gradient fill (inverted)",
+        "Tubular fill",
+        "Tubular fill (inverted)"}
 
-    Private backgroundStyles_Spanish() As String
-    Private backgroundStyles() As String
+    Private backgroundStyles_Spanish() As String = New String() {
+        "Color sólido",
+        "Gradiente",
+        "Gradiente invertido",
+        "Gradiente tubular",
+        "Gradiente tubular invertido"}
+    Private backgroundStyles() As String = backgroundStyles_English
     ''' <summary>
     ''' Background styles in the same order as backgroundStyles; the two arrays are indexed
     ''' together.
     ''' </summary>
-    Private backgroundStyles_Values() As STYLEBACKGROUND
+    Private backgroundStyles_Values() As STYLEBACKGROUND = New STYLEBACKGROUND() {
+        STYLEBACKGROUND.STYLEBACKGROUND_SOLID,
+        STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT,
+        STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT_INVERTED,
+        STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT_TUBULAR,
+        STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT_TUBULAR_INVERTED
+        }
 
-    Friend m_lngStyle As STYLE2D3D
+    Friend m_lngStyle As STYLE2D3D = STYLE2D3D.STYLE2D_BAR
     Friend m_arrSeries() As ArrayList
     Friend m_arrSeriesSum() As Double
     Friend m_arrSeriesAcum() As ArrayList
@@ -86,64 +247,64 @@ Partial Public Class Super2d3dGraph
     Friend m_dblSeriesRangeZ As Double
     Friend m_dblSeriesMiddleZ As Double
     Friend m_surface As Bitmap
-    Friend m_strTitle As String
-    Friend m_strLegendCaption As String
+    Friend m_strTitle As String = "Title"
+    Friend m_strLegendCaption As String = "Legend"
     Friend m_arrSeriesLegend() As String
     Friend m_arrItemsLegend() As String
-    Friend m_LegendFont As Font
-    Friend m_LegendColor As Color
-    Friend m_TitleFont As Font
-    Friend m_ValuesFont As Font
-    Friend m_ValuesColor As Color
-    Friend m_ValuesBackColor As Color
-    Friend m_TitleColor As Color
-    Friend m_lngNumDividersY As Long
-    Friend m_blnShowDividersX As Boolean
+    Friend m_LegendFont As Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
+    Friend m_LegendColor As Color = Color.Black
+    Friend m_TitleFont As Font = New Font("Arial", 15, FontStyle.Bold, GraphicsUnit.Point)
+    Friend m_ValuesFont As Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
+    Friend m_ValuesColor As Color = Color.Black
+    Friend m_ValuesBackColor As Color = Color.FromArgb(255, 192, 255, 255)
+    Friend m_TitleColor As Color = Color.Black
+    Friend m_lngNumDividersY As Long = 10
+    Friend m_blnShowDividersX As Boolean = False
     Friend m_lngNumX As Long
-    Friend m_blnShowValues As Boolean
-    Friend m_BorderColor As Color
-    Friend m_BackColor As Color
-    Friend m_BackStyle As STYLEBACKGROUND
-    Friend m_blnShadow As Boolean
-    Friend m_blnLegend As Boolean
-    Friend m_blnDataTable As Boolean
-    Friend m_DataTableFont As Font
-    Friend m_strDataTableCaption As String
-    Friend m_DataTableColor As Color
-    Friend m_lngResolution As Integer
-    Friend m_blnSolidColor As Boolean
-    Friend m_strValuesFormat As String
-    Friend m_ValuesStyle As STYLECAPTION
-    Friend m_sngSlantX As Single
-    Friend m_sngSlantY As Single
-    Friend m_Quality As System.Drawing.Drawing2D.SmoothingMode
-    Friend m_blnSurface As Boolean
-    Friend m_WallsStyle As STYLEWALLS
-    Friend m_blnItemsLegend As Boolean
-    Friend m_blnAutoRefresh As Boolean
-    Friend m_blnXAxis As Boolean
+    Friend m_blnShowValues As Boolean = True
+    Friend m_BorderColor As Color = Color.Red
+    Friend m_BackColor As Color = Color.White
+    Friend m_BackStyle As STYLEBACKGROUND = STYLEBACKGROUND.STYLEBACKGROUND_SOLID
+    Friend m_blnShadow As Boolean = False
+    Friend m_blnLegend As Boolean = True
+    Friend m_blnDataTable As Boolean = True
+    Friend m_DataTableFont As Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
+    Friend m_strDataTableCaption As String = "Data Table"
+    Friend m_DataTableColor As Color = Color.Black
+    Friend m_lngResolution As Integer = 72
+    Friend m_blnSolidColor As Boolean = False
+    Friend m_strValuesFormat As String = "N"
+    Friend m_ValuesStyle As STYLECAPTION = STYLECAPTION.STYLECAPTION_ROUNDED_SQUARE
+    Friend m_sngSlantX As Single = 30
+    Friend m_sngSlantY As Single = 30
+    Friend m_Quality As System.Drawing.Drawing2D.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
+    Friend m_blnSurface As Boolean = True
+    Friend m_WallsStyle As STYLEWALLS = STYLEWALLS.STYLEWALLS_NOWALLS
+    Friend m_blnItemsLegend As Boolean = False
+    Friend m_blnAutoRefresh As Boolean = True
+    Friend m_blnXAxis As Boolean = False
     Friend m_arrCalculation() As Double
-    Friend m_CalculationStyle As CALCULATION
-    Friend m_CalculationLineStyle As Pen
-    Friend m_ValuesLocationStyle As STYLECAPTIONLOCATION
-    Friend m_WallsBackStyle As STYLEWALLBACKGROUND
-    Friend m_WallsBackColorPrincipal As Color
-    Friend m_WallsBackColorSecondary As Color
-    Friend m_DataTableBackColor As Color
-    Friend m_PointStyle As STYLEPOINT
-    Friend m_PointSize As Integer
-    Friend m_BubbleMaxRadius As Integer
-    Friend m_LicenseActivated As Boolean
-    Friend m_blnXAxisLabelsRotated As Boolean
-    Friend m_blnYAxisLabelsRotated As Boolean
-    Friend m_blnMarkHighest As Boolean
-    Friend m_blnMarkLowest As Boolean
-    Friend m_YAxisNumericFormat As String
-    Friend m_YAxisScaleMode As SCALEMODE
+    Friend m_CalculationStyle As CALCULATION = CALCULATION.CALCULATION_NONE
+    Friend m_CalculationLineStyle As Pen = New Pen(Color.Blue, 3)
+    Friend m_ValuesLocationStyle As STYLECAPTIONLOCATION = STYLECAPTIONLOCATION.STYLECAPTIONLOCATION_SMART_PLACEMENT
+    Friend m_WallsBackStyle As STYLEWALLBACKGROUND = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_BANDS
+    Friend m_WallsBackColorPrincipal As Color = Color.FromArgb(64, 148, 232, 255)
+    Friend m_WallsBackColorSecondary As Color = Color.FromArgb(128, 148, 232, 255)
+    Friend m_DataTableBackColor As Color = Color.White
+    Friend m_PointStyle As STYLEPOINT = STYLEPOINT.STYLEPOINT_CIRCLE
+    Friend m_PointSize As Integer = 4
+    Friend m_BubbleMaxRadius As Integer = 100
+    Friend m_LicenseActivated As Boolean = False
+    Friend m_blnXAxisLabelsRotated As Boolean = False
+    Friend m_blnYAxisLabelsRotated As Boolean = False
+    Friend m_blnMarkHighest As Boolean = False
+    Friend m_blnMarkLowest As Boolean = False
+    Friend m_YAxisNumericFormat As String = "N"
+    Friend m_YAxisScaleMode As SCALEMODE = SCALEMODE.SCALEMODE_AUTOMATIC
     Friend m_YAxisScaleMinimum As Double
     Friend m_YAxisScaleMaximum As Double
-    Friend m_XAxisNumericFormat As String
-    Friend m_XAxisScaleMode As SCALEMODE
+    Friend m_XAxisNumericFormat As String = "N"
+    Friend m_XAxisScaleMode As SCALEMODE = SCALEMODE.SCALEMODE_AUTOMATIC
     Friend m_XAxisScaleMinimumNumeric As Double
     Friend m_XAxisScaleMaximumNumeric As Double
     Friend m_XAxisScaleMinimumDateTime As Date
@@ -152,54 +313,54 @@ Partial Public Class Super2d3dGraph
     Friend m_GridBackgroundImage As Image
     Friend m_GridBackgroundImageTransparency As Integer
     Friend m_arrItemsHighlight() As String
-    Friend m_ValuesAlignment As StringAlignment
-    Friend m_YAxisTitle As String
-    Friend m_YAxisTitleFont As Font
-    Friend m_XAxisTitle As String
-    Friend m_XAxisTitleFont As Font
-    Friend m_LegendAlignment As STYLEALIGNMENT
-    Friend m_intDepth As Integer
-    Friend m_blnShowPoints As Boolean
-    Friend m_intHoleSize As Integer
-    Friend m_sngThickness As Double
-    Friend m_blnAllowBuiltinDialog As Boolean
-    Friend m_BultInDialogLanguage As LANGUAGE
-    Friend m_strLicenseeInfo As String
-    Friend m_YAxisValuesFont As Font
-    Friend m_XAxisValuesFont As Font
-    Friend m_intMarginRight As Integer
-    Friend m_intMarginLeft As Integer
-    Friend m_intMarginTop As Integer
-    Friend m_intMarginBottom As Integer
-    Friend m_intXAxisHeight As Integer
-    Friend m_YAxisLocation As STYLEYAXISLOCATION
+    Friend m_ValuesAlignment As StringAlignment = StringAlignment.Far
+    Friend m_YAxisTitle As String = ""
+    Friend m_YAxisTitleFont As Font = New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.Point)
+    Friend m_XAxisTitle As String = ""
+    Friend m_XAxisTitleFont As Font = New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.Point)
+    Friend m_LegendAlignment As STYLEALIGNMENT = STYLEALIGNMENT.STYLEALIGNMENT_MIDDLE_RIGHT
+    Friend m_intDepth As Integer = 30
+    Friend m_blnShowPoints As Boolean = True
+    Friend m_intHoleSize As Integer = 40
+    Friend m_sngThickness As Double = 30
+    Friend m_blnAllowBuiltinDialog As Boolean = True
+    Friend m_BultInDialogLanguage As LANGUAGE = LANGUAGE.LANG_ENGLISH
+    Friend m_strLicenseeInfo As String = ""
+    Friend m_YAxisValuesFont As Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
+    Friend m_XAxisValuesFont As Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
+    Friend m_intMarginRight As Integer = 20
+    Friend m_intMarginLeft As Integer = 20
+    Friend m_intMarginTop As Integer = 20
+    Friend m_intMarginBottom As Integer = 20
+    Friend m_intXAxisHeight As Integer = 1000
+    Friend m_YAxisLocation As STYLEYAXISLOCATION = STYLEYAXISLOCATION.STYLEYAXISLOCATION_LEFT
     ''' <summary>
     ''' A Visual Basic Collection, so indexes start at 1, and item 1 is the first chart.
     ''' </summary>
-    Friend m_Charts As Collection
-    Friend m_YAxisLeftWidth As Integer
-    Friend m_YAxisRightWidth As Integer
-    Friend m_YAxisCurrentWidth As Integer
-    Friend m_blnCompositeMode As Boolean
-    Friend m_blnCompositing As Boolean
+    Friend m_Charts As Collection = New Collection()
+    Friend m_YAxisLeftWidth As Integer = 0
+    Friend m_YAxisRightWidth As Integer = 0
+    Friend m_YAxisCurrentWidth As Integer = 0
+    Friend m_blnCompositeMode As Boolean = False
+    Friend m_blnCompositing As Boolean = False
     Friend m_rectChart As Rectangle
     Friend m_intLegendHeight As Integer
-    Friend m_YAxisColor As Color
-    Friend m_XAxisColor As Color
-    Friend m_LegendBackColor As Color
-    Friend m_lngNumDividersX As Long
-    Friend m_intShadowOffset As Integer
-    Friend m_blnColoredShadows As Boolean
-    Friend m_blnShadowSmooth As Boolean
-    Friend m_blnShowDividersY As Boolean
-    Friend m_blnXAxisLabelsRotated90 As Boolean
-    Friend m_blnHotSpots As Boolean
+    Friend m_YAxisColor As Color = Color.Black
+    Friend m_XAxisColor As Color = Color.Black
+    Friend m_LegendBackColor As Color = Color.White
+    Friend m_lngNumDividersX As Long = 0
+    Friend m_intShadowOffset As Integer = 5
+    Friend m_blnColoredShadows As Boolean = False
+    Friend m_blnShadowSmooth As Boolean = True
+    Friend m_blnShowDividersY As Boolean = True
+    Friend m_blnXAxisLabelsRotated90 As Boolean = False
+    Friend m_blnHotSpots As Boolean = False
     Friend m_vcc As ValueCaptionRenderer
     Friend m_caption As ValueCaption
-    Friend m_HotSpotBackColor As Color
-    Friend m_HotSpotColor As Color
-    Friend _g As CustomGraphics
-    Friend m_blnShowLegendInDatatable As Boolean
+    Friend m_HotSpotBackColor As Color = Color.FromArgb(220, 255, 255, 64)
+    Friend m_HotSpotColor As Color = Color.FromArgb(255, 0, 0, 128)
+    Friend _g As CustomGraphics = New CustomGraphics()
+    Friend m_blnShowLegendInDatatable As Boolean = True
     Friend m_XAxisMinDateTime As Date
     Friend m_XAxisMaxDateTime As Date
     Friend m_GaugeBackStyle() As SolidBrush
@@ -398,6 +559,7 @@ Partial Public Class Super2d3dGraph
     Public Event ValueMouseOver As ValueMouseOverEventHandler
     Public Event SelectionDragStart As SelectionDragStartEventHandler
     Public Event SelectionDragEnd As SelectionDragEndEventHandler
+    Public Event BeforeEndPaint As BeforeEndPaintEventHandler
 
     Private m_arrLegendCaptions() As String
     Private m_arrLegendColors() As Brush
@@ -413,6 +575,18 @@ Partial Public Class Super2d3dGraph
     ''' context. Select the previous handle back before deleting it.
     ''' </summary>
     Public Declare Auto Function DeleteObject Lib "gdi32.dll" Alias "DeleteObject" (ByVal hObject As IntPtr) As Boolean
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Component Designer.
+        InitializeComponent()
+
+        ' Field initializers run right after MyBase.New(), so m_Charts already exists here. This
+        ' chart becomes the first entry of its own chart collection, at index 1, because a VB
+        ' Collection is one-based.
+        m_Charts.Add(Me)
+    End Sub
 
     ''' <summary>
     ''' Only managed cleanup runs when disposing is True. The finalizer path goes straight to the
