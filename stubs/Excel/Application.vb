@@ -4,6 +4,8 @@ Public MustInherit Class _Application
     Friend ReadOnly Functions As New Dictionary(Of String, Tuple(Of String(), Func(Of Object(), Object)))(StringComparer.OrdinalIgnoreCase)
     Private Mode As XlCalculation = XlCalculation.xlCalculationAutomatic
     Private Dirty, Calculating As Boolean
+    Private Handle As Integer
+    Private Window As WinForms.Form
 
     ''' <summary>Raised after each recalculation.</summary>
     Public Event AfterCalculate()
@@ -18,8 +20,20 @@ Public MustInherit Class _Application
     Public Property ScreenUpdating As Boolean = True
     Public Property EnableEvents As Boolean = True
     Public Property DisplayAlerts As Boolean = True
-    ''' <summary>Read-only in Excel; here the host sets it to its own window's handle.</summary>
+    ''' <summary>Excel's main window, over which the add-in shows its progress window: a hidden window of the stand-in's own
+    ''' unless the host sets its window's handle (read-only in Excel).</summary>
     Public Property Hwnd As Integer
+        Get
+            If Handle = 0 Then
+                Window = New WinForms.Form
+                Handle = Window.Handle.ToInt32()
+            End If
+            Return Handle
+        End Get
+        Set(value As Integer)
+            Handle = value
+        End Set
+    End Property
     ''' <summary>The Range whose formula is being evaluated, while a registered function runs.</summary>
     Public ReadOnly Property Caller As Object
     ''' <summary>The macro that Run was last asked to run.</summary>

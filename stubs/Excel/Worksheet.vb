@@ -224,9 +224,10 @@ Friend Module Addresses
         Return items(CInt(index) - 1)
     End Function
 
-    ''' <summary>"B2" or "$A$1:$B$5" as a block.</summary>
+    ''' <summary>"B2", "$A$1:$B$5", whole columns "A:B" or whole rows "2:5" as a block.</summary>
     Friend Function Area(text As String) As Rect
-        Dim m = AreaPattern.Match(text.Trim())
+        text = Regex.Replace(text.Trim(), "^(\$?[A-Z]{1,3}):(\$?[A-Z]{1,3})$", "${1}1:${2}" & Worksheet.MaxRows, RegexOptions.IgnoreCase)
+        Dim m = AreaPattern.Match(Regex.Replace(text, "^(\$?\d+):(\$?\d+)$", "A${1}:XFD${2}"))
         If Not m.Success Then Throw New FormatException("Not a reference: " & text)
         Dim r1 = CInt(m.Groups(2).Value), c1 = ColumnNumber(m.Groups(1).Value), r2 = r1, c2 = c1
         If m.Groups(3).Success Then
