@@ -38,8 +38,15 @@ Public Class Dialog
             used -= 1
         Loop
         Dim separator = CStr(App.International(XlApplicationInternational.xlListSeparator))
-        cell.Formula = "=" & m.Groups(1).Value & "(" & String.Join(separator, args.Take(used)) & ")"
+        cell.Formula = "=" & m.Groups(1).Value & "(" & String.Join(separator, args.Take(used).Select(AddressOf Quoted)) & ")"
         Return True
+    End Function
+
+    ''' <summary>As Excel's wizard does, a bare word that is no reference or TRUE/FALSE is taken as text: MyMacro becomes "MyMacro".</summary>
+    Private Shared Function Quoted(arg As String) As String
+        Dim t = arg.Trim()
+        If Not Regex.IsMatch(t, "^[A-Za-z_][\w. ]*$") OrElse Regex.IsMatch(t, "^(\$?[A-Z]{1,3}\$?\d+(:\$?[A-Z]{1,3}\$?\d+)?|TRUE|FALSE)$", RegexOptions.IgnoreCase) Then Return arg
+        Return """" & t & """"
     End Function
 End Class
 
