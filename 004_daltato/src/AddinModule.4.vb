@@ -7,7 +7,7 @@ Partial Public Class AddinModule
     ''' Every Define method writes an unclosed call for its distribution into the active cell, then
     ''' opens Excel's function wizard so the user supplies the parameters.
     ''' </summary>
-    Private Sub DefineBernoulli()
+    Private Sub DefineBernoulli() Handles MCBernoulli.OnClick
         ' Any exception from either step is discarded without a message.
         Try
             ' The wizard must open after this assignment, because it takes the function from the
@@ -18,7 +18,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub DefineBinomial()
+    Private Sub DefineBinomial() Handles MCBinomial.OnClick
         Try
             ExcelApp.ActiveCell.Formula = "=BINOMIALRAND("
             ExcelApp.Dialogs(Excel.XlBuiltInDialog.xlDialogFunctionWizard).Show()
@@ -26,7 +26,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub DefineGeometric()
+    Private Sub DefineGeometric() Handles MCGeometric.OnClick
         Try
             ExcelApp.ActiveCell.Formula = "=GEOMETRICRAND("
             ExcelApp.Dialogs(Excel.XlBuiltInDialog.xlDialogFunctionWizard).Show()
@@ -34,7 +34,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub DefineNegativeBinomial()
+    Private Sub DefineNegativeBinomial() Handles MCNegativeBinomial.OnClick
         Try
             ExcelApp.ActiveCell.Formula = "=NEGATIVEBINOMIALRAND("
             ExcelApp.Dialogs(Excel.XlBuiltInDialog.xlDialogFunctionWizard).Show()
@@ -42,7 +42,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub DefineHyperGeometric()
+    Private Sub DefineHyperGeometric() Handles MCHypergeometric.OnClick
         Try
             ExcelApp.ActiveCell.Formula = "=HYPERGEOMETRICRAND("
             ExcelApp.Dialogs(Excel.XlBuiltInDialog.xlDialogFunctionWizard).Show()
@@ -50,7 +50,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub DefinePoisson()
+    Private Sub DefinePoisson() Handles MCPoisson.OnClick
         Try
             ExcelApp.ActiveCell.Formula = "=POISSONRAND("
             ExcelApp.Dialogs(Excel.XlBuiltInDialog.xlDialogFunctionWizard).Show()
@@ -58,7 +58,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub DefineUserDefined()
+    Private Sub DefineUserDefined() Handles MCUserDefined.OnClick
         Try
             ExcelApp.ActiveCell.Formula = "=USERDEFINEDRAND("
             ExcelApp.Dialogs(Excel.XlBuiltInDialog.xlDialogFunctionWizard).Show()
@@ -66,7 +66,7 @@ Partial Public Class AddinModule
         End Try
     End Sub
 
-    Private Sub DefineBeta()
+    Private Sub DefineBeta() Handles MCBeta.OnClick
         Try
             ExcelApp.ActiveCell.Formula = "=BETARAND("
             ExcelApp.Dialogs(Excel.XlBuiltInDialog.xlDialogFunctionWizard).Show()

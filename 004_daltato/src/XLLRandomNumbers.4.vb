@@ -19,7 +19,7 @@ Partial Public Class XLLRandomNumbers
             Try
                 ' In random mode the calling cell is never looked up or recorded, and 0.0 is
                 ' passed where the other paths pass a percentile.
-                If GenerateRandom Then Return MonteCarlo.RandomNumbers.POISSONRAND(Mean, 0.0)
+                If GenerateRandom Then Return RandomNumbers.POISSONRAND(Mean, 0.0)
                 Dim r As ADXExcelRef = _Module.CallWorksheetFunction(ADXExcelWorksheetFunction.XlCaller)               '  89 xlCaller
                 ' The R1C1 address is the key that later identifies the flipped cell. Recording
                 ' and the flip check must build it the same way, or no cell will ever match.
@@ -48,17 +48,17 @@ Partial Public Class XLLRandomNumbers
                     Cells.Add(cell)
                     ' While recording, every cell returns the median so that the recorded pass is
                     ' repeatable.
-                    Return MonteCarlo.RandomNumbers.POISSONRAND(Mean, 0.5)
+                    Return RandomNumbers.POISSONRAND(Mean, 0.5)
                 ElseIf FlipCell >= 0 And FlipCell < Cells.Count Then
                     ' Only the entry at index FlipCell is compared. Every other cell, including
                     ' any other entry with the same address, gets the median.
                     If Cells(FlipCell).Address = address Then
-                        Return MonteCarlo.RandomNumbers.POISSONRAND(Mean, Percentil)
+                        Return RandomNumbers.POISSONRAND(Mean, Percentil)
                     Else
-                        Return MonteCarlo.RandomNumbers.POISSONRAND(Mean, 0.5)
+                        Return RandomNumbers.POISSONRAND(Mean, 0.5)
                     End If
                 Else
-                    Return MonteCarlo.RandomNumbers.POISSONRAND(Mean, 0.5)
+                    Return RandomNumbers.POISSONRAND(Mean, 0.5)
                 End If
             Catch
                 ' Any failure, including bad arguments or a failed xlCaller lookup, shows as
@@ -73,7 +73,7 @@ Partial Public Class XLLRandomNumbers
         ''' </summary>
         Public Shared Function BETARAND(ByVal Alpha As Object, Beta As Object) As Object
             Try
-                If GenerateRandom Then Return MonteCarlo.RandomNumbers.BETARAND(Alpha, Beta, 0.0)
+                If GenerateRandom Then Return RandomNumbers.BETARAND(Alpha, Beta, 0.0)
                 Dim r As ADXExcelRef = _Module.CallWorksheetFunction(ADXExcelWorksheetFunction.XlCaller)               '  89 xlCaller
                 Dim address As String = r.ConvertToR1C1Style()
                 If RecordCells Then
@@ -90,15 +90,15 @@ Partial Public Class XLLRandomNumbers
                         cell.NumberFormat = "0.000"
                     End Try
                     Cells.Add(cell)
-                    Return MonteCarlo.RandomNumbers.BETARAND(Alpha, Beta, 0.5)
+                    Return RandomNumbers.BETARAND(Alpha, Beta, 0.5)
                 ElseIf FlipCell >= 0 And FlipCell < Cells.Count Then
                     If Cells(FlipCell).Address = address Then
-                        Return MonteCarlo.RandomNumbers.BETARAND(Alpha, Beta, Percentil)
+                        Return RandomNumbers.BETARAND(Alpha, Beta, Percentil)
                     Else
-                        Return MonteCarlo.RandomNumbers.BETARAND(Alpha, Beta, 0.5)
+                        Return RandomNumbers.BETARAND(Alpha, Beta, 0.5)
                     End If
                 Else
-                    Return MonteCarlo.RandomNumbers.BETARAND(Alpha, Beta, 0.5)
+                    Return RandomNumbers.BETARAND(Alpha, Beta, 0.5)
                 End If
             Catch
                 Return ADXExcelError.ADXExcelErrorValue
@@ -111,7 +111,7 @@ Partial Public Class XLLRandomNumbers
         ''' </summary>
         Public Shared Function CAUCHYRAND(ByVal Location As Object, Scale As Object) As Object
             Try
-                If GenerateRandom Then Return MonteCarlo.RandomNumbers.CAUCHYRAND(Location, Scale, 0.0)
+                If GenerateRandom Then Return RandomNumbers.CAUCHYRAND(Location, Scale, 0.0)
                 Dim r As ADXExcelRef = _Module.CallWorksheetFunction(ADXExcelWorksheetFunction.XlCaller)               '  89 xlCaller
                 Dim address As String = r.ConvertToR1C1Style()
                 If RecordCells Then
@@ -128,15 +128,15 @@ Partial Public Class XLLRandomNumbers
                         cell.NumberFormat = "0.000"
                     End Try
                     Cells.Add(cell)
-                    Return MonteCarlo.RandomNumbers.CAUCHYRAND(Location, Scale, 0.5)
+                    Return RandomNumbers.CAUCHYRAND(Location, Scale, 0.5)
                 ElseIf FlipCell >= 0 And FlipCell < Cells.Count Then
                     If Cells(FlipCell).Address = address Then
-                        Return MonteCarlo.RandomNumbers.CAUCHYRAND(Location, Scale, Percentil)
+                        Return RandomNumbers.CAUCHYRAND(Location, Scale, Percentil)
                     Else
-                        Return MonteCarlo.RandomNumbers.CAUCHYRAND(Location, Scale, 0.5)
+                        Return RandomNumbers.CAUCHYRAND(Location, Scale, 0.5)
                     End If
                 Else
-                    Return MonteCarlo.RandomNumbers.CAUCHYRAND(Location, Scale, 0.5)
+                    Return RandomNumbers.CAUCHYRAND(Location, Scale, 0.5)
                 End If
             Catch
                 Return ADXExcelError.ADXExcelErrorValue
@@ -149,7 +149,7 @@ Partial Public Class XLLRandomNumbers
         ''' </summary>
         Public Shared Function GAMMARAND(ByVal Scale As Object, Shape As Object, Threshold As Object) As Object
             Try
-                If GenerateRandom Then Return MonteCarlo.RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.0)
+                If GenerateRandom Then Return RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.0)
                 Dim r As ADXExcelRef = _Module.CallWorksheetFunction(ADXExcelWorksheetFunction.XlCaller)               '  89 xlCaller
                 Dim address As String = r.ConvertToR1C1Style()
                 If RecordCells Then
@@ -166,15 +166,15 @@ Partial Public Class XLLRandomNumbers
                         cell.NumberFormat = "0.000"
                     End Try
                     Cells.Add(cell)
-                    Return MonteCarlo.RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.5)
+                    Return RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.5)
                 ElseIf FlipCell >= 0 And FlipCell < Cells.Count Then
                     If Cells(FlipCell).Address = address Then
-                        Return MonteCarlo.RandomNumbers.GAMMARAND(Scale, Shape, Threshold, Percentil)
+                        Return RandomNumbers.GAMMARAND(Scale, Shape, Threshold, Percentil)
                     Else
-                        Return MonteCarlo.RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.5)
+                        Return RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.5)
                     End If
                 Else
-                    Return MonteCarlo.RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.5)
+                    Return RandomNumbers.GAMMARAND(Scale, Shape, Threshold, 0.5)
                 End If
             Catch
                 Return ADXExcelError.ADXExcelErrorValue
@@ -187,7 +187,7 @@ Partial Public Class XLLRandomNumbers
         ''' </summary>
         Public Shared Function TRIANGULARRAND(ByVal Min As Object, Mode As Object, Max As Object) As Object
             Try
-                If GenerateRandom Then Return MonteCarlo.RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.0)
+                If GenerateRandom Then Return RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.0)
                 Dim r As ADXExcelRef = _Module.CallWorksheetFunction(ADXExcelWorksheetFunction.XlCaller)               '  89 xlCaller
                 Dim address As String = r.ConvertToR1C1Style()
                 If RecordCells Then
@@ -204,15 +204,15 @@ Partial Public Class XLLRandomNumbers
                         cell.NumberFormat = "0.000"
                     End Try
                     Cells.Add(cell)
-                    Return MonteCarlo.RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.5)
+                    Return RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.5)
                 ElseIf FlipCell >= 0 And FlipCell < Cells.Count Then
                     If Cells(FlipCell).Address = address Then
-                        Return MonteCarlo.RandomNumbers.TRIANGULARRAND(Min, Mode, Max, Percentil)
+                        Return RandomNumbers.TRIANGULARRAND(Min, Mode, Max, Percentil)
                     Else
-                        Return MonteCarlo.RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.5)
+                        Return RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.5)
                     End If
                 Else
-                    Return MonteCarlo.RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.5)
+                    Return RandomNumbers.TRIANGULARRAND(Min, Mode, Max, 0.5)
                 End If
             Catch
                 Return ADXExcelError.ADXExcelErrorValue
@@ -225,7 +225,7 @@ Partial Public Class XLLRandomNumbers
         ''' </summary>
         Public Shared Function DISCRETETRIANGULARRAND(ByVal Min As Object, Mode As Object, Max As Object) As Object
             Try
-                If GenerateRandom Then Return MonteCarlo.RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.0)
+                If GenerateRandom Then Return RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.0)
                 Dim r As ADXExcelRef = _Module.CallWorksheetFunction(ADXExcelWorksheetFunction.XlCaller)               '  89 xlCaller
                 Dim address As String = r.ConvertToR1C1Style()
                 If RecordCells Then
@@ -242,15 +242,15 @@ Partial Public Class XLLRandomNumbers
                         cell.NumberFormat = "0.000"
                     End Try
                     Cells.Add(cell)
-                    Return MonteCarlo.RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.5)
+                    Return RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.5)
                 ElseIf FlipCell >= 0 And FlipCell < Cells.Count Then
                     If Cells(FlipCell).Address = address Then
-                        Return MonteCarlo.RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, Percentil)
+                        Return RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, Percentil)
                     Else
-                        Return MonteCarlo.RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.5)
+                        Return RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.5)
                     End If
                 Else
-                    Return MonteCarlo.RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.5)
+                    Return RandomNumbers.DISCRETETRIANGULARRAND(Min, Mode, Max, 0.5)
                 End If
             Catch
                 Return ADXExcelError.ADXExcelErrorValue
