@@ -410,14 +410,14 @@ Partial Public Class Super2d3dGraph
         End If
     End Sub
 
-    Private Sub Super2d3dGraph_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Super2d3dGraph_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         CheckLicense()
     End Sub
 
 
 #Region "MouseUp, MouseDrop, MouseEnter, MouseLeave, MouseMove"
 
-    Private Sub Super2d3dGraph_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Super2d3dGraph_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         Dim blnRefrescar As Boolean
 
 

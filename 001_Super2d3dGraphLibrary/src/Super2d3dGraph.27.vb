@@ -252,7 +252,7 @@ Partial Public Class Super2d3dGraph
     Return Nothing
 
   End Function
-  Private Sub Super2d3dGraph_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs)
+  Private Sub Super2d3dGraph_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
     m_blnHasDragged = False
 
     If m_EnableRectangularSelectionOnDrag Then
@@ -494,7 +494,7 @@ Partial Public Class Super2d3dGraph
     ChartInMove = False
   End Sub
 
-  Private Sub Super2d3dGraph_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+  Private Sub Super2d3dGraph_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
 
     ' Each event moves the target by exactly one m_ZoomInterval, whatever the size of Delta. For
     ' example, a Delta of -240 still counts as one step.

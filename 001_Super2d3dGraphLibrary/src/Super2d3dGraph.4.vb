@@ -374,7 +374,7 @@ Partial Public Class Super2d3dGraph
 
             mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Hole size (doughnut)", "Tamaño del agujero central (doughnut)"), AddressOf Me.ContextMenu_HoleSize_Click)
             mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Thickness", "Grosor"), AddressOf Me.ContextMenu_Thickness_Click)
-            mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Toggle surface", "Muestra/oculta el nivel de superficie"), AddressOf Me.ContextMenu_Surface_Click)
+            mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Toggle surface", "Muestra/oculta el nivel de superficie"), AddressOf Me.ContextMenu_3dSurface_Click)
             mnu.MenuItems.Add("-")
 
             ' Opciones 3D, T3D, XYZ, etc.

@@ -126,7 +126,10 @@ Partial Public Class Super2d3dGraph
         STYLE2D3D.STYLE3D_SPLINE_AREA,
         STYLE2D3D.STYLE3D_SPLINE_STACKED_AREA,
         STYLE2D3D.STYLE3D_STACKED_BAR,
-        STYLE2D3D.STYLE3D_STACKED_COLUMN
+        STYLE2D3D.STYLE3D_STACKED_COLUMN,
+        STYLE2D3D.STYLE2D_SPLINE_AREA, STYLE2D3D.STYLE2D_RADAR, STYLE2D3D.STYLE2D_TORNADO, STYLE2D3D.STYLE2D_GAUGE, STYLE2D3D.STYLE2D_GANTT,
+        STYLE2D3D.STYLE2D_XY, STYLE2D3D.STYLE2D_XY_LINE, STYLE2D3D.STYLE2D_XY_SPLINE, STYLE2D3D.STYLE2D_XY_SPLINE_DEV, STYLE2D3D.STYLE2D_XY_DATETIME, STYLE2D3D.STYLE2D_XY_LINE_DATETIME,
+        STYLE2D3D.STYLE3D_COLUMN_XYZ, STYLE2D3D.STYLE3D_XYZ_LINE, STYLE2D3D.STYLE3D_XYZ_SCATTER, STYLE2D3D.STYLE3D_XYZ_MESH, STYLE2D3D.STYLE3D_XYZ_SURFACE, STYLE2D3D.STYLE3D_XYZ_SURFACE_TRIANGLE
         }
     Private chartDimensions() As Integer = New Integer() {
         1, ' bars are 2d charts
@@ -159,7 +162,10 @@ Partial Public Class Super2d3dGraph
         1, ' 3d spline area is a 1d chart
         1, ' 3d spline stacked area is a 1d chart
         1, ' 3d stacked bar is a 1d chart
-        1'stacked column
+        1, 'stacked column
+        1, 1, 1, 1, 3, ' styles with no menu caption: 2D spline area, radar, tornado, gauge, Gantt
+        2, 2, 2, 3, 2, 2, ' XY, XY lines, XY spline, XY spline with deviation, XY date-time, XY lines date-time
+        3, 3, 3, 3, 3, 3 ' XYZ styles
     }
 
     ''' <summary>
@@ -388,8 +394,8 @@ Partial Public Class Super2d3dGraph
     Friend m_blnPermisoEscrituraDisco As Boolean
     Friend m_blnItemsLegendSet As Boolean
     Friend m_GridLineStyle As Pen
-    Friend m_dblShowValuesMin As Double
-    Friend m_dblShowValuesMax As Double
+    Friend m_dblShowValuesMin As Double = Double.MinValue
+    Friend m_dblShowValuesMax As Double = Double.MaxValue
     Friend m_PieBorderStyle As Pen
     Friend m_DataTableStartIndex As Integer
     Friend m_DataTableLastIndex As Integer
@@ -435,7 +441,7 @@ Partial Public Class Super2d3dGraph
     Friend m_ZAxisValuesFont As Font
     Friend m_ZAxisColor As Color
     Friend m_ZAxisTitle As String
-    Friend m_ValuesCaptions() As String
+    Friend m_ValuesCaptions() As String = New String() {}
     Friend m_ZAxisTitleFont As Font
     Friend m_BackgroundImage As Image
     Friend m_SeriesPointSize() As Integer
@@ -463,7 +469,7 @@ Partial Public Class Super2d3dGraph
     Friend m_blnAnimating As Boolean
     Friend m_HotSpotOutlineEnabled As Boolean
     Friend m_HotSpotOutlineStyle As Pen
-    Friend m_ItemsSelected As ArrayList
+    Friend m_ItemsSelected As New ArrayList
     Friend m_MouseLastY As Integer
     Friend m_MouseLastX As Integer
     Friend m_SurfaceWireOnly As Boolean
@@ -530,9 +536,9 @@ Partial Public Class Super2d3dGraph
     Private m_arrDblSeries()()() As Double
     Private m_blnComputedDoublesValid As Boolean
     Private m_blnDirtyParameters As Boolean
-    Private m_valuesFormattedDict As Dictionary(Of Integer, String)
-    Private m_penBlack As Pen
-    Private m_brushBlack As SolidBrush
+    Private m_valuesFormattedDict As New Dictionary(Of Integer, String)
+    Private m_penBlack As New Pen(Color.Black)
+    Private m_brushBlack As New SolidBrush(Color.Black)
     Friend m_HotSpotLabelStyle As HOTSPOT_LABEL_STYLE
     Friend m_HotSpotLabelShadowOffset As Integer
     Friend m_HotSpotLabelShadowColor As Color

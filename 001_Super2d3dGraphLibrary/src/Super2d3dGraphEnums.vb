@@ -172,6 +172,7 @@ Namespace SuperGraph
         BOTH_AXIS
         XAXIS_ONLY
         YAXIS_ONLY
+        ZAXIS_ONLY
     End Enum
 
     Public Enum HOTSPOT_LABEL_STYLE
