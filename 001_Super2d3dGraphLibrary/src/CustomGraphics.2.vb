@@ -192,6 +192,14 @@ Public Class CustomGraphics
         _g.DrawPolygon(pen, points)
     End Sub
 
+    Public Sub FillPolygon(ByVal brush As Brush, ByVal p0 As PointF, ByVal p1 As PointF, ByVal p2 As PointF)
+        FillPolygon(brush, New PointF() {p0, p1, p2})
+    End Sub
+
+    Public Sub DrawPolygon(ByVal pen As Pen, ByVal p0 As PointF, ByVal p1 As PointF, ByVal p2 As PointF)
+        DrawPolygon(pen, New PointF() {p0, p1, p2})
+    End Sub
+
     ''' <summary>
     ''' Only the latest angle is stored for the SVG, whereas the Graphics combines successive
     ''' rotations. Transforms made while svgMode is off are not recorded at all.

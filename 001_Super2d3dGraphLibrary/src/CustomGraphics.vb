@@ -327,3 +327,34 @@ Friend Class Line3dRenderer
 	End Sub
 
 End Class
+
+<Description("Clase para el dibujado de rectángulos en 3d")> _
+Friend Class Rectangle3dRenderer
+
+	''' <summary>
+	''' Draws a 3D bar: r is the front face, and the top and right faces go back by (dx, -dy).
+	''' The front face is filled last so it covers the others.
+	''' </summary>
+	Public Sub New(ByVal g As CustomGraphics, ByVal r As RectangleF, ByVal dx As Single, ByVal dy As Single, ByVal rColor As Rectangle, ByVal c2 As Color, ByVal c1 As Color)
+		Dim pen_bordes As Pen = New Pen(Color.FromArgb(64, 0, 0, 0), 1)
+		pen_bordes.LineJoin = LineJoin.Bevel
+
+		' The depth faces are darker and lighter, opaque copies of the colours.
+		Dim c1a As Color = Color.FromArgb(255, ControlPaint.Dark(c1, 0.2F))
+		Dim c2a As Color = Color.FromArgb(255, ControlPaint.Light(c2, 0.2F))
+
+		' Top face, then right face.
+		Dim caras()() As PointF = { _
+			New PointF() {New PointF(r.Left, r.Top), New PointF(r.Left + dx, r.Top - dy), New PointF(r.Right + dx, r.Top - dy), New PointF(r.Right, r.Top)}, _
+			New PointF() {New PointF(r.Right, r.Top), New PointF(r.Right + dx, r.Top - dy), New PointF(r.Right + dx, r.Bottom - dy), New PointF(r.Right, r.Bottom)}}
+		For Each cara As PointF() In caras
+			g.FillPolygon(New LinearGradientBrush(rColor, c1a, c2a, LinearGradientMode.Vertical), cara)
+			g.DrawPolygon(pen_bordes, cara)
+		Next
+
+		g.FillRectangle(New LinearGradientBrush(rColor, c1, c2, LinearGradientMode.Vertical), r)
+		g.DrawRectangle(pen_bordes, Rectangle.Round(r))
+
+	End Sub
+
+End Class
