@@ -530,10 +530,10 @@ Partial Public Class Super2d3dGraph
                 lngCurrentSize = m_arrItemsLegend.Length
             End If
             If lngCurrentSize < lngNumX Then
-                ' ReDim takes an upper bound, so the array ends with lngNumX + 1 slots. The loop
-                ' fills up to lngNumX - 1 and the extra slot stays Nothing, so a later call with
-                ' the same count pads nothing.
-                ReDim Preserve m_arrItemsLegend(lngNumX)
+                ' ReDim takes an upper bound, so the array ends with exactly lngNumX slots and
+                ' the loop fills every missing one; an extra empty slot would stay Nothing when a
+                ' later call pads the array further.
+                ReDim Preserve m_arrItemsLegend(lngNumX - 1)
                 Do While lngCurrentSize < lngNumX
                     ' Default names are zero-based: "Item 0", "Item 1" and so on.
                     m_arrItemsLegend(lngCurrentSize) = "Item " & lngCurrentSize
@@ -548,7 +548,7 @@ Partial Public Class Super2d3dGraph
                 lngCurrentSize = m_arrItemsHighlight.Length
             End If
             If lngCurrentSize < lngNumX Then
-                ReDim Preserve m_arrItemsHighlight(lngNumX)
+                ReDim Preserve m_arrItemsHighlight(lngNumX - 1)
                 Do While lngCurrentSize < lngNumX
                     m_arrItemsHighlight(lngCurrentSize) = ""
                     lngCurrentSize = lngCurrentSize + 1
@@ -563,7 +563,7 @@ Partial Public Class Super2d3dGraph
                 lngCurrentSize = m_arrSeriesColor.Length
             End If
             If lngCurrentSize < lngNumColors Then
-                ReDim Preserve m_arrSeriesColor(lngNumColors)
+                ReDim Preserve m_arrSeriesColor(lngNumColors - 1)
                 Do While lngCurrentSize < lngNumColors
                     ' Only missing slots get random colours. Colours already set are kept, and
                     ' longer arrays are never trimmed.
@@ -579,7 +579,7 @@ Partial Public Class Super2d3dGraph
                 lngCurrentSize = m_arrSeriesFillStyle.Length
             End If
             If lngCurrentSize < lngNumColors Then
-                ReDim Preserve m_arrSeriesFillStyle(lngNumColors)
+                ReDim Preserve m_arrSeriesFillStyle(lngNumColors - 1)
                 Do While lngCurrentSize < lngNumColors
                     ' Alpha 0 makes default fill brushes fully transparent.
                     m_arrSeriesFillStyle(lngCurrentSize) = New SolidBrush(Color.FromArgb(0, Rnd() * 255, Rnd() * 255, Rnd() * 255))
@@ -594,7 +594,7 @@ Partial Public Class Super2d3dGraph
                 lngCurrentSize = m_arrSeriesLineStyle.Length
             End If
             If lngCurrentSize < lngNumColors Then
-                ReDim Preserve m_arrSeriesLineStyle(lngNumColors)
+                ReDim Preserve m_arrSeriesLineStyle(lngNumColors - 1)
                 Dim objPen As Pen
                 Do While lngCurrentSize < lngNumColors
                     objPen = New Pen(Color.FromArgb(255, Rnd() * 255, Rnd() * 255, Rnd() * 255), 3)
@@ -616,6 +616,20 @@ Partial Public Class Super2d3dGraph
                 Loop
             End If
 
+            'Getting the number of border pens in the series
+            If Not IsArray(m_arrSeriesBorderStyle) Then
+                lngCurrentSize = 0
+            Else
+                lngCurrentSize = m_arrSeriesBorderStyle.Length
+            End If
+            If lngCurrentSize < lngNumColors Then
+                ReDim Preserve m_arrSeriesBorderStyle(lngNumColors - 1)
+                Do While lngCurrentSize < lngNumColors
+                    m_arrSeriesBorderStyle(lngCurrentSize) = New Pen(Color.FromArgb(64, 0, 0, 0))
+                    lngCurrentSize = lngCurrentSize + 1
+                Loop
+            End If
+
             'Getting the number of legends in the series
             If Not IsArray(m_arrSeriesLegend) Then
                 lngCurrentSize = 0
@@ -623,7 +637,7 @@ Partial Public Class Super2d3dGraph
                 lngCurrentSize = m_arrSeriesLegend.Length
             End If
             If lngCurrentSize < lngNumY Then
-                ReDim Preserve m_arrSeriesLegend(lngNumY)
+                ReDim Preserve m_arrSeriesLegend(lngNumY - 1)
                 Do While lngCurrentSize < lngNumY
                     m_arrSeriesLegend(lngCurrentSize) = "Legend " & lngCurrentSize
                     lngCurrentSize = lngCurrentSize + 1
@@ -637,7 +651,7 @@ Partial Public Class Super2d3dGraph
                 lngCurrentSize = m_arrSeriesPictures.Length
             End If
             If lngCurrentSize < lngNumY Then
-                ReDim Preserve m_arrSeriesPictures(lngNumY)
+                ReDim Preserve m_arrSeriesPictures(lngNumY - 1)
                 Do While lngCurrentSize < lngNumY
                     ' Missing pictures get a blank 10x10 bitmap.
                     m_arrSeriesPictures(lngCurrentSize) = New Bitmap(10, 10)

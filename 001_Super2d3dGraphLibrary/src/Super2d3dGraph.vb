@@ -382,9 +382,9 @@ Partial Public Class Super2d3dGraph
     Friend m_arrSeriesBorderStyle() As Pen
     Friend m_YAxisTickLength As Integer
     Friend m_HotSpotCross As Boolean
-    Friend m_HotSpotCrossLineStyle As Pen
-    Friend m_HotSpotDateTimeFormat As String
-    Friend m_HotSpotNumericFormat As String
+    Friend m_HotSpotCrossLineStyle As New Pen(Color.Gray)
+    Friend m_HotSpotDateTimeFormat As String = "d"
+    Friend m_HotSpotNumericFormat As String = "N"
     Friend m_SurfaceBrushStyle As Brush
     Friend m_GanttTodayLabel As String
     Friend m_GanttTodayDate As Date
@@ -393,10 +393,10 @@ Partial Public Class Super2d3dGraph
     Friend m_ItemsColor() As List(Of Color)
     Friend m_blnPermisoEscrituraDisco As Boolean
     Friend m_blnItemsLegendSet As Boolean
-    Friend m_GridLineStyle As Pen
+    Friend m_GridLineStyle As New Pen(Color.LightGray)
     Friend m_dblShowValuesMin As Double = Double.MinValue
     Friend m_dblShowValuesMax As Double = Double.MaxValue
-    Friend m_PieBorderStyle As Pen
+    Friend m_PieBorderStyle As New Pen(Color.Transparent)
     Friend m_DataTableStartIndex As Integer
     Friend m_DataTableLastIndex As Integer
     Friend m_DataTableStartIndex_CurrentValue As Integer
@@ -430,16 +430,16 @@ Partial Public Class Super2d3dGraph
     Private m_XYZ_ZAngle_LastValue As Double
     Private m_XYZ_cosZAngle As Double
     Private m_XYZ_sinZAngle As Double
-    Friend m_XAxisTickLength As Integer
-    Friend m_ZAxisTickLength As Integer
+    Friend m_XAxisTickLength As Integer = 5
+    Friend m_ZAxisTickLength As Integer = 5
     Friend m_dblSeriesMaxZAcum As Double
     Friend m_dblSeriesMinZAcum As Double
     Friend m_dblSeriesRangeZAcum As Double
     Friend m_dblSeriesMiddleZAcum As Double
     Friend m_lngNumDividersZ As Long
     Friend m_ZAxisNumericFormat As String
-    Friend m_ZAxisValuesFont As Font
-    Friend m_ZAxisColor As Color
+    Friend m_ZAxisValuesFont As Font = New Font("Arial", 12, FontStyle.Regular, GraphicsUnit.Point)
+    Friend m_ZAxisColor As Color = Color.Black
     Friend m_ZAxisTitle As String
     Friend m_ValuesCaptions() As String = New String() {}
     Friend m_ZAxisTitleFont As Font
@@ -468,7 +468,7 @@ Partial Public Class Super2d3dGraph
     Friend m_DataTableAdditionalRowTitle As String
     Friend m_blnAnimating As Boolean
     Friend m_HotSpotOutlineEnabled As Boolean
-    Friend m_HotSpotOutlineStyle As Pen
+    Friend m_HotSpotOutlineStyle As New Pen(Color.Black, 2)
     Friend m_ItemsSelected As New ArrayList
     Friend m_MouseLastY As Integer
     Friend m_MouseLastX As Integer

@@ -67,7 +67,7 @@ Imports System.ComponentModel
         End If
     End Sub
 
-    Private Function m_intCollide(ByRef vc1 As ValueCaption, ByRef vc2 As ValueCaption, ByRef strValueFormat As String, ByRef fnt As Font, ByRef yDisp As Integer) As Integer
+    Private Function m_intCollide(ByRef vc1 As ValueCaption, ByRef vc2 As ValueCaption, ByVal strValueFormat As String, ByRef fnt As Font, ByRef yDisp As Integer) As Integer
         Dim d1 As Integer
         Dim d2 As Integer
 
@@ -123,7 +123,7 @@ Imports System.ComponentModel
         Return intNeededDisplacement
     End Function
 
-    Private Function m_blnSafeMove(ByRef vcIndex As Integer, ByRef strValueFormat As String, ByRef fnt As Font, ByRef yDisp As Integer) As Boolean
+    Private Function m_blnSafeMove(ByRef vcIndex As Integer, ByVal strValueFormat As String, ByRef fnt As Font, ByRef yDisp As Integer) As Boolean
         Dim intShift As Integer
 
         ' A move is accepted only if the shifted caption overlaps no other caption. Each check
