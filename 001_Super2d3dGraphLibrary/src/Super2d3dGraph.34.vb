@@ -31,6 +31,21 @@ Partial Public Class Super2d3dGraph
         Dim n As Integer = m_arrSeries.Length
         Dim intCols As Integer = CInt(Math.Ceiling(Math.Sqrt(n)))
         Dim intRows As Integer = CInt(Math.Ceiling(n / intCols))
+        ' Nothing sets the gauge styles, so each gauge takes its series colour and black pens.
+        If m_GaugeBackStyle Is Nothing OrElse m_GaugeBackStyle.Length < n Then
+            ReDim m_GaugeBackStyle(n - 1), m_GaugeBorderStyle(n - 1), m_GaugeCentralCircleRadius(n - 1), m_GaugeCentralCircleBackStyle(n - 1)
+            ReDim m_GaugeCentralCircleBorderStyle(n - 1), m_GaugeBigTickStyle(n - 1), m_GaugeSmallTickStyle(n - 1), m_GaugeNeedleStyle(n - 1)
+            For i As Integer = 0 To n - 1
+                m_GaugeBackStyle(i) = New SolidBrush(m_arrSeriesColor(i))
+                m_GaugeBorderStyle(i) = m_penBlack
+                m_GaugeCentralCircleRadius(i) = 0.15
+                m_GaugeCentralCircleBackStyle(i) = New SolidBrush(Color.Gray)
+                m_GaugeCentralCircleBorderStyle(i) = m_penBlack
+                m_GaugeBigTickStyle(i) = New Pen(Color.Black, 2)
+                m_GaugeSmallTickStyle(i) = m_penBlack
+                m_GaugeNeedleStyle(i) = New Pen(Color.Black, 3)
+            Next
+        End If
         For i As Integer = 0 To n - 1
             m_DrawGaugeGraph(New Rectangle(r.Left + (i Mod intCols) * r.Width \ intCols, r.Top + (i \ intCols) * r.Height \ intRows, r.Width \ intCols - 10, r.Height \ intRows - 10), i)
         Next
