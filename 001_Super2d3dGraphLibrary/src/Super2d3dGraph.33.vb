@@ -597,14 +597,15 @@ Partial Public Class Super2d3dGraph
     End Sub
 
     ''' <summary>
-    ''' Grid rows are series and cells are items, as in m_SelectionAddValueCaption. Changes the
-    ''' chart makes in the grid itself are not mirrored back.
+    ''' A cell maps to a series and item as SeriesFactory.AddDataFromSource reads the scheme:
+    ''' columns are series in CELL_VALUES, rows otherwise. Changes the chart makes in the grid
+    ''' itself are not mirrored back.
     ''' </summary>
     Private Sub m_DataSource_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_DataSource.SelectionChanged
         If m_blnDataSourceUpdating Or m_vcc Is Nothing Then Exit Sub
         m_ItemsSelected.Clear()
         For Each cell As DataGridViewCell In m_DataSource.SelectedCells
-            Dim vc As ValueCaption = m_vcc.GetByItemIndex(cell.RowIndex, cell.ColumnIndex)
+            Dim vc As ValueCaption = If(m_DataSourceMode = DATASOURCE_SCHEME.CELL_VALUES, m_vcc.GetByItemIndex(cell.ColumnIndex, cell.RowIndex), m_vcc.GetByItemIndex(cell.RowIndex, cell.ColumnIndex))
             If vc IsNot Nothing Then m_ItemsSelected.Add(vc)
         Next
         SelectionRefresh()

@@ -642,6 +642,8 @@ Partial Public Class Super2d3dGraph
     ''' the surface is stretched with DrawImage instead.
     ''' </summary>
     Friend Sub DrawImageFast(ByVal destination As Graphics, ByVal sourceGraphics As Graphics, ByVal sourceBitmap As Bitmap)
+        ' Mono's libgdiplus has no GDI32 BitBlt: there the surface is drawn 1:1 through GDI+.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then destination.DrawImageUnscaled(sourceBitmap, 0, 0) : Return
         Dim hdc As IntPtr = destination.GetHdc()
         Dim hdc2 As IntPtr = sourceGraphics.GetHdc()
         ' GetHbitmap creates a new GDI bitmap on every paint. It is freed with DeleteObject after
