@@ -1,5 +1,3 @@
-Imports AddinExpress.MSO
-
 ''' <summary>The rules the worksheet functions rest on: each law's quantile, the argument checks, the seed.</summary>
 Public Class RandomNumbersTests
 
