@@ -1,5 +1,3 @@
-Imports System.Text.RegularExpressions
-
 ''' <summary>The 33 worksheet functions through formulas of the Excel stand-in, in their three modes.</summary>
 Public Class WorksheetFunctionTests
     Private Shared ReadOnly Formulas As String() = {
