@@ -385,7 +385,7 @@ Partial Public Class Super2d3dGraph
     Friend m_HotSpotCrossLineStyle As New Pen(Color.Gray)
     Friend m_HotSpotDateTimeFormat As String = "d"
     Friend m_HotSpotNumericFormat As String = "N"
-    Friend m_SurfaceBrushStyle As Brush
+    Friend m_SurfaceBrushStyle As Brush = New SolidBrush(Color.FromArgb(64, 148, 232, 255))
     Friend m_GanttTodayLabel As String
     Friend m_GanttTodayDate As Date
     Friend m_DataTableHeight As Long
@@ -421,13 +421,13 @@ Partial Public Class Super2d3dGraph
     Friend m_XYZ_YAngle As Double
     Friend m_XYZ_XAngle As Double
     Friend m_XYZ_ZAngle As Double
-    Private m_XYZ_YAngle_LastValue As Double
+    Private m_XYZ_YAngle_LastValue As Double = Double.NaN
     Private m_XYZ_cosYAngle As Double
     Private m_XYZ_sinYAngle As Double
-    Private m_XYZ_XAngle_LastValue As Double
+    Private m_XYZ_XAngle_LastValue As Double = Double.NaN
     Private m_XYZ_cosXAngle As Double
     Private m_XYZ_sinXAngle As Double
-    Private m_XYZ_ZAngle_LastValue As Double
+    Private m_XYZ_ZAngle_LastValue As Double = Double.NaN
     Private m_XYZ_cosZAngle As Double
     Private m_XYZ_sinZAngle As Double
     Friend m_XAxisTickLength As Integer = 5
@@ -501,7 +501,7 @@ Partial Public Class Super2d3dGraph
     Friend m_ZoomTargetOffsetZ As Double
     Friend m_ZoomZAxisScaleMinOriginal As Double
     Friend m_ZoomZAxisScaleMaxOriginal As Double
-    Friend m_arrSurfaceGradientColors As List(Of Color)
+    Friend m_arrSurfaceGradientColors As New List(Of Color)
     Friend m_XAxisDirection As Integer
     Friend m_YAxisDirection As Integer
     Friend m_ZAxisDirection As Integer
