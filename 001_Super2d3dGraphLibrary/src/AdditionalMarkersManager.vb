@@ -1,5 +1,3 @@
-Imports System.Drawing.Drawing2D
-
 ''' <summary>
 ''' Draws the layers that go over a finished chart: the selection and the tooltip. It keeps the
 ''' chart as it was before them, so a changed selection is redrawn without drawing the chart

@@ -1,6 +1,3 @@
-Imports System.Drawing.Imaging
-Imports System.Runtime.InteropServices
-
 Namespace ImageQuantization
 
     ''' <summary>

@@ -1,7 +1,3 @@
-Imports System.Drawing.Drawing2D
-Imports System.Globalization
-Imports System.Text
-
 ''' <summary>
 ''' Records the drawing calls of CustomGraphics as SVG elements. Coordinates are the chart's
 ''' points, so the document is width by height units.

@@ -1,6 +1,3 @@
-Imports System.Drawing.Drawing2D
-Imports System.ComponentModel
-
 ''' <summary>
 ''' The caption of one value: where its text goes (X, Y), the point it belongs to (X_HotSpot,
 ''' Y_HotSpot) and, once a zone is added, the shape that a mouse hit test matches.

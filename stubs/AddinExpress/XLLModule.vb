@@ -1,8 +1,6 @@
 ' Stand-in for the add-in framework's XLL module (AddinExpress.MSO): worksheet functions described by
 ' ADXExcelFunctionDescriptor components are registered with the Excel stand-in by ConnectToHost.
 
-Imports System.Reflection
-
 ''' <summary>Error results a worksheet function may return; every name shows as #VALUE!.</summary>
 Public Enum ADXExcelError
     Value = 15
