@@ -502,9 +502,9 @@ Partial Public Class Super2d3dGraph
     Friend m_ZoomZAxisScaleMinOriginal As Double
     Friend m_ZoomZAxisScaleMaxOriginal As Double
     Friend m_arrSurfaceGradientColors As New List(Of Color)
-    Friend m_XAxisDirection As Integer
-    Friend m_YAxisDirection As Integer
-    Friend m_ZAxisDirection As Integer
+    Friend m_XAxisDirection As Integer = 1
+    Friend m_YAxisDirection As Integer = 1
+    Friend m_ZAxisDirection As Integer = 1
     Private m_XAxisStart As Double
     Private m_YAxisStart As Double
     Private m_ZAxisStart As Double
