@@ -1,5 +1,3 @@
-<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("MonteCarloTests")>
-
 Public Class MCmain
 
     ''' <summary>
