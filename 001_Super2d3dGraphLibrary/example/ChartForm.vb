@@ -1,0 +1,52 @@
+''' <summary>
+''' The chart library's example: a chart and the grid it reads. Start: ChartExample.exe data [style],
+''' where data is a text file (tab-separated: first line the column headers, each later line its row
+''' header and values) or numbers given on the command line (rows split by ";", values by ","), and
+''' style a STYLE2D3D member name. XYZ styles read the headers as x and z. Everything else is on the
+''' chart's right-click menu.
+''' </summary>
+Public Class ChartForm
+    Inherits Form
+
+    Private ReadOnly grid As New DataGridView With {.Dock = DockStyle.Bottom, .Height = 170, .AllowUserToAddRows = False}
+    Private ReadOnly chart As New Super2d3dGraph With {.Dock = DockStyle.Fill}
+
+    Public Sub New(ByVal rows As String()(), ByVal style As STYLE2D3D, ByVal title As String)
+        Text = "Super2d3dGraph example - " & title
+        Size = New Size(900, 720)
+        For Each h In rows(0).Skip(1)
+            grid.Columns(grid.Columns.Add(h, h)).ValueType = GetType(Double)
+        Next
+        For Each r In rows.Skip(1)
+            grid.Rows(grid.Rows.Add(r.Skip(1).Select(Function(v) CObj(Val(v))).ToArray)).HeaderCell.Value = r(0)
+        Next
+        Controls.Add(chart)
+        Controls.Add(grid)
+        Dim xyz = style >= STYLE2D3D.STYLE3D_BAR
+        chart.Title = title
+        chart.Style = style
+        chart.SetDataSource(grid, If(xyz, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS, DATASOURCE_SCHEME.CELL_VALUES))
+        Dim rowHeads = rows.Skip(1).Select(Function(r) r(0)).ToArray
+        chart.SeriesLegend = If(xyz, rowHeads, rows(0).Skip(1).ToArray)
+        chart.ItemsLegend = If(xyz, rows(0).Skip(1).ToArray, rowHeads)
+        chart.BuiltinDialogAllowed = True
+    End Sub
+
+    <STAThread>
+    Public Shared Sub Main(ByVal args As String())
+        If args.Length = 0 Then
+            MessageBox.Show("ChartExample.exe data-file-or-numbers [STYLE2D3D name]" & vbCrLf & "numbers: 12,8,15;9,11,7", "Super2d3dGraph example")
+            Exit Sub
+        End If
+        Dim rows As String()()
+        If IO.File.Exists(args(0)) Then
+            rows = IO.File.ReadAllLines(args(0)).Where(Function(l) l.Trim <> "").Select(Function(l) l.Split(ControlChars.Tab)).ToArray
+        Else
+            Dim data = args(0).Split(";"c).Select(Function(l, i) {CStr(i + 1)}.Concat(l.Split(","c)).ToArray).ToArray
+            rows = {Enumerable.Range(0, data(0).Length).Select(Function(i) If(i = 0, "", CStr(i))).ToArray}.Concat(data).ToArray
+        End If
+        Dim style = If(args.Length > 1, CType([Enum].Parse(GetType(STYLE2D3D), args(1), True), STYLE2D3D), STYLE2D3D.STYLE2D_BAR)
+        Application.EnableVisualStyles()
+        Application.Run(New ChartForm(rows, style, IO.Path.GetFileName(args(0))))
+    End Sub
+End Class
