@@ -72,7 +72,8 @@ Partial Public Class Super2d3dGraph
                     For i = 0 To intNumSeries
                         intCaptionCounter = intCaptionCounter + 1
                         m_arrLegendCaptions(intCaptionCounter) = m_Charts(lngChartIndex).SeriesLegend(i)
-                        m_arrLegendColors(intCaptionCounter) = m_Charts(lngChartIndex).SeriesFillStyle(i)
+                        ' A pie has one brush per item, so a series beyond them keeps no brush.
+                        If i <= UBound(m_Charts(lngChartIndex).SeriesFillStyle, 1) Then m_arrLegendColors(intCaptionCounter) = m_Charts(lngChartIndex).SeriesFillStyle(i)
                     Next
                 End If
             End If

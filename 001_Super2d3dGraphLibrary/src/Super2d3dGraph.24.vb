@@ -330,8 +330,11 @@ Partial Public Class Super2d3dGraph
                 Me._g.DrawRectangle(Me.m_penBlack, reg)
                 If (Me.m_blnShowLegendInDatatable) Then
                     reg = New Rectangle((y + 5), (i + 5), (ls - 10), (ls - 10))
-                    Me._g.FillRectangle(g.SeriesFillStyle(cn), reg)
-                    Me._g.DrawRectangle(New Pen(CType(g.SeriesColor(cn), Color), 2.0!), reg)
+                    ' A pie has one colour per item, so a series beyond them gets no swatch.
+                    If cn <= UBound(g.SeriesColor) Then
+                        Me._g.FillRectangle(g.SeriesFillStyle(cn), reg)
+                        Me._g.DrawRectangle(New Pen(CType(g.SeriesColor(cn), Color), 2.0!), reg)
+                    End If
                     rf = New RectangleF((reg.Left + ls), i, r.Width, ls)
                     If (cn < g.SeriesLegend.Length) Then
                         Me._g.DrawString(g.SeriesLegend(cn), Me.m_DataTableFont, New SolidBrush(Me.m_DataTableColor), rf, sf)

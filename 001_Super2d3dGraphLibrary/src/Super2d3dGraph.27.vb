@@ -605,18 +605,22 @@ Partial Public Class Super2d3dGraph
       ' Write the Previous Transparent Bit. If not the NetScape 2.0 won't work
       bw.Write(NextGifBit, 0, 8)
 
-      bit(798) = 135
-      bw.Write(bit, 789, 10)
+      ' The image descriptor follows the encoder's own control block (at 789) or, with none (Mono), the
+      ' color map (at 781); a color table of the frame's own after it is skipped.
+      Dim d As Integer = If(bit(781) = 44, 781, 789)
+      Dim s As Integer = d + 10 + If(bit(d + 9) >= 128, 3 << ((bit(d + 9) And 7) + 1), 0)
+      bit(d + 9) = 135
+      bw.Write(bit, d, 10)
 
 
       ' Write the Local Color Map
       bw.Write(bit, 13, 768)
 
       ' Form Spacing BetweenThe Images
-      bw.Write(bit, 799, bit.Length - 800)
+      bw.Write(bit, s, bit.Length - s - 1)
 
       If i = intFrames Then
-        bw.Write(";")
+        bw.Write(CByte(59)) ' the trailer byte alone: a String would be written with a length prefix
       End If
 
       ' The stream is emptied after each frame, so the next ToArray holds only that frame's bytes.

@@ -391,7 +391,7 @@ Partial Public Class Super2d3dGraph
     Friend m_DataTableHeight As Long
     Friend m_HotSpotToolTips() As ArrayList
     Friend m_ItemsColor() As List(Of Color)
-    Friend m_blnPermisoEscrituraDisco As Boolean
+    Friend m_blnPermisoEscrituraDisco As Boolean = True ' read by the menu and never set, so its Save submenu never showed
     Friend m_blnItemsLegendSet As Boolean
     Friend m_GridLineStyle As New Pen(Color.LightGray)
     Friend m_dblShowValuesMin As Double = Double.MinValue

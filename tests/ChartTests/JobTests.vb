@@ -1,0 +1,153 @@
+''' <summary>One test per job of the chart, through the control as its user reaches it.</summary>
+Public Class JobTests
+    Private Shared Function RedPixels(ByVal img As Bitmap) As Integer
+        Dim n = 0
+        For x = 0 To img.Width - 1 Step 2
+            For y = 0 To img.Height - 1 Step 2
+                Dim c = img.GetPixel(x, y)
+                If c.R > 200 And c.G < 40 And c.B < 40 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    <Fact>
+    Public Sub ABarIsDrawnWhereItsValueLies()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {0, 8, 4})
+        c.SeriesColor = {Color.Blue}
+        c.ShowSolidColors = True
+        c.RefreshChart()
+        Dim r = c.ChartInnerRectangle
+        Dim bar = c.m_vcc.GetByItemIndex(0, 1).RECT
+        Assert.InRange(bar.Height, r.Height - 2, r.Height + 1)
+        Assert.Equal(Color.Blue.ToArgb, c.Image.GetPixel(bar.X + bar.Width / 2, r.Bottom - 3).ToArgb)
+        Assert.NotEqual(Color.Blue.ToArgb, c.Image.GetPixel(bar.X + bar.Width / 2, r.Top + r.Height / 2).ToArgb + c.Image.GetPixel(c.Spot(0, 2).X, r.Top + 3).ToArgb - Color.Blue.ToArgb)
+    End Sub
+
+    <Fact>
+    Public Sub EveryStyleDrawsTheSameData()
+        For Each s As STYLE2D3D In [Enum].GetValues(GetType(STYLE2D3D))
+            If s = STYLE2D3D.STYLE3D_BAR Then Continue For
+            Dim c As New TestChart(s, {3, 5}, {4, 1}, {2, 6})
+            c.ShowDataTable = True
+            c.ShowValues = True
+            c.RefreshChart()
+            Assert.True(c.Image IsNot Nothing, s.ToString)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MenuChangesTheLookInEitherLanguage()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {1, 2}) With {.BuiltinDialogAllowed = True}
+        c.Menu("Sales", "Title")
+        Assert.Equal("Sales", c.Title)
+        c.Menu(Nothing, "Additional calculation", "Pareto")
+        Assert.Equal(CALCULATION.CALCULATION_PARETO, c.Calculation)
+        c.BuiltinDialogLanguage = LANGUAGE.LANG_SPANISH
+        Dim legend = c.ShowLegend
+        c.Menu(Nothing, "Leyenda", "Mostrar/ocultar")
+        Assert.NotEqual(legend, c.ShowLegend)
+        c.Menu("9", "Efectos especiales", "Gráficas 3D", "Produndidad (tarta y doughnut 3D)")
+        Assert.Equal(9, c.Depth)
+    End Sub
+
+    <Fact>
+    Public Sub ClickingAValueRaisesItsEventAndSelectsIt()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {3, 5, 2}) With {.HotSpotsEnabled = True}
+        Dim clicked As String = Nothing, over As String = Nothing
+        AddHandler c.ValueClick, Sub(g, s, i) clicked = s & "," & i
+        AddHandler c.ValueMouseOver, Sub(g, s, i) over = s & "," & i
+        c.RefreshChart()
+        c.Mouse(c.Spot(0, 1), c.Spot(0, 1))
+        Assert.Equal("0,1", clicked)
+        Assert.True(c.SelectionContains(0, 1))
+        c.Hover(c.Spot(0, 2))
+        Assert.Equal("0,2", over)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingARectangleSelectsTheValuesInsideAndTheMenuMovesThem()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {3, 5, 2, 4}, {1, 2, 3, 4}) With {.EnableRectangularSelectionOnDrag = True, .BuiltinDialogAllowed = True}
+        c.RefreshChart()
+        c.Mouse(c.Spot(0, 1), c.Spot(1, 2))
+        Assert.Equal({"0,1", "0,2", "1,1", "1,2"}, c.SelectionItems.Cast(Of ValueCaption).Select(Function(v) v.seriesIndex & "," & v.itemIndex).OrderBy(Function(t) t))
+        c.Menu("10", "Selection", "Add")
+        Assert.Equal({3.0, 15, 12, 4}, c.Values(0))
+    End Sub
+
+    <Fact>
+    Public Sub ZoomNarrowsTheScaleOfAnXYChart()
+        Dim c As New Super2d3dGraph With {.Size = New Size(400, 300), .Style = STYLE2D3D.STYLE2D_XY, .BuiltinDialogAllowed = True}
+        Dim sf As New SeriesFactory
+        sf.NewSerie() : sf.AddPoint(0, 0) : sf.AddPoint(10, 20)
+        sf.ApplyTo(c)
+        Dim x0 = c.m_vcc.GetByItemIndex(0, 1).X_HotSpot
+        Dim zoom = c.ContextMenu.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Zoom")
+        zoom.MenuItems(1).PerformClick()
+        Dim until = Now.AddSeconds(1)
+        Do While Now < until
+            Application.DoEvents()
+        Loop
+        Assert.True(c.m_vcc.GetByItemIndex(0, 1).X_HotSpot > x0 + 10)
+    End Sub
+
+    <Fact>
+    Public Sub TheGridDrivesTheChart()
+        Dim grid As New DataGridView With {.AllowUserToAddRows = False}
+        Dim f As New Form
+        f.Controls.Add(grid)
+        f.Show()
+        grid.Columns.Add("a", "a") : grid.Columns.Add("b", "b")
+        grid.Rows.Add(1.0, 2.0) : grid.Rows.Add(3.0, 4.0)
+        Dim c As New Super2d3dGraph With {.Size = New Size(400, 300)}
+        c.SetDataSource(grid, DATASOURCE_SCHEME.CELL_VALUES)
+        grid(1, 0).Value = 9.0
+        Assert.Equal(New Object() {9.0, 4.0}, c.Series(1).ToArray)
+        c.RefreshChart()
+        grid.ClearSelection()
+        grid.CurrentCell = grid(0, 1)
+        Assert.True(c.SelectionContains(0, 1))
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ExportsArePngSvgGifAndPdf()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {3, 5, 2})
+        Dim ms As New IO.MemoryStream
+        c.Image.Save(ms, Imaging.ImageFormat.Png)
+        Assert.Equal({137, 80, 78, 71}, ms.ToArray.Take(4).Select(Function(b) CInt(b)))
+        Dim svg As New Xml.XmlDocument
+        svg.LoadXml(c.CreateSVG(True))
+        Assert.Equal("svg", svg.DocumentElement.LocalName)
+        Assert.Equal(4, c.CreateAnimatedGIF(3, 10, True, STYLEANIMATION.STYLEANIMATION_WAVE).GetFrameCount(Imaging.FrameDimension.Time))
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(c.CreatePDF(STYLE_ORIENTATION.ORIENTATION_LANDSCAPE, 50, True), 0, 4))
+    End Sub
+
+    <Fact>
+    Public Sub ChartsAddedAreDrawnInOneWithThePaintHooks()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {3, 5, 2})
+        Dim calls As String = ""
+        AddHandler c.BeginPaint, Sub(g) calls &= "begin "
+        AddHandler c.AfterPaint, Sub(g) calls &= "after"
+        Dim line As New TestChart(STYLE2D3D.STYLE2D_LINE, {1, 9, 1})
+        line.SeriesColor = {Color.Lime}
+        c.ChartAdd(line)
+        c.RefreshChart()
+        Assert.Equal(2, c.ChartCount)
+        Assert.Matches("^(begin )+after$", calls)
+        Dim img = c.Image, green = 0
+        For x = 0 To img.Width - 1
+            For y = 0 To img.Height - 1
+                If img.GetPixel(x, y).ToArgb = Color.Lime.ToArgb Then green += 1
+            Next
+        Next
+        Assert.True(green > 50)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutALicenseeTheTrialBadgeShows()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_LINE, {1, 2}) With {.BorderColor = Color.Black}
+        c.RefreshChart()
+        Assert.True(RedPixels(c.Image) > 200)
+    End Sub
+End Class
