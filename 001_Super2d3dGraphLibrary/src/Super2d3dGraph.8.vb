@@ -222,10 +222,6 @@ Partial Public Class Super2d3dGraph
             If num > m_YAxisScaleMaximum Then
               num = m_YAxisScaleMaximum
             End If
-          Case SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
-            If num > m_YAxisScaleMaximum Then
-              num = m_YAxisScaleMaximum
-            End If
         End Select
         If num > m_dblSeriesMaxY Then
           m_dblSeriesMaxY = num

@@ -1,0 +1,129 @@
+''' <summary>The rules the jobs rest on: scales, hit testing, selection moves and the grid layouts.</summary>
+Public Class ScaleRules
+    Private Shared Function Scale(ByVal c As Super2d3dGraph) As Double()
+        Return {c.YAxisScaleMinimumCalculated, c.YAxisScaleMaximumCalculated}
+    End Function
+
+    <Fact>
+    Public Sub AutomaticScalesSpanTheDataOrStartAtZero()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {2, 8}, {5, 3})
+        Assert.Equal({2.0, 8}, Scale(c))
+        c.YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
+        Assert.Equal({0.0, 8}, Scale(c))
+    End Sub
+
+    <Fact>
+    Public Sub AFixedScaleKeepsItsLimits()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {2, 8})
+        c.YAxisScaleMinimum = 1
+        c.YAxisScaleMaximum = 30
+        c.YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
+        Assert.Equal({1.0, 30}, Scale(c))
+    End Sub
+
+    <Fact>
+    Public Sub XYZChartsScaleEachAxis()
+        Dim c As New Super2d3dGraph With {.Size = New Size(400, 300), .Style = STYLE2D3D.STYLE3D_XYZ_SCATTER}
+        Dim sf As New SeriesFactory
+        sf.NewSerie() : sf.AddPoint(1, 5, 2) : sf.AddPoint(4, -1, 9)
+        sf.ApplyTo(c)
+        Assert.Equal({1.0, 4, -1, 5, 2, 9}, {c.XAxisScaleMinimumCalculated, c.XAxisScaleMaximumCalculated, c.YAxisScaleMinimumCalculated, c.YAxisScaleMaximumCalculated, c.ZAxisScaleMinimumCalculated, c.ZAxisScaleMaximumCalculated})
+    End Sub
+End Class
+
+Public Class HitTestRules
+    Private Shared Function Renderer() As ValueCaptionRenderer
+        Dim r As New ValueCaptionRenderer(Nothing, False, 0, 5)
+        r.AddCaption(New ValueCaption(2, 0, 50, 50, 9.0))
+        r.AddCaption(New ValueCaption(0, 0, 10, 10, 1.0))
+        r.AddCaption(New ValueCaption(0, 1, 14, 10, 2.0))
+        Dim shaped As New ValueCaption(1, 0, 100, 100, 3.0)
+        shaped.AddZoneRectangle(New RectangleF(90, 90, 20, 20))
+        r.AddCaption(shaped)
+        Return r
+    End Function
+
+    <Fact>
+    Public Sub APositivePrecisionTakesTheFirstPointStrictlyWithinIt()
+        Assert.Equal(0, Renderer.HitTest(13, 10, 4).itemIndex)
+        Assert.Null(Renderer.HitTest(10, 14, 4))
+    End Sub
+
+    <Fact>
+    Public Sub ANegativePrecisionTakesTheNearestPoint()
+        Assert.Equal(1, Renderer.HitTest(13, 10, -4).itemIndex)
+    End Sub
+
+    <Fact>
+    Public Sub AZoneMatchesAnywhereInside()
+        Assert.Equal(1, Renderer.HitTest(108, 92, 1).seriesIndex)
+    End Sub
+
+    <Fact>
+    Public Sub AValueOutsideTheRendererRangeIsNeverHit()
+        Assert.Null(Renderer.HitTest(50, 50, 3))
+    End Sub
+End Class
+
+Public Class SelectionRules
+    Private Shared Function Selected(ByVal move As Action(Of TestChart)) As String
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {1, 2, 3}, {4, 5, 6})
+        c.RefreshChart()
+        c.SelectionAddItem(1, 2)
+        move(c)
+        Dim vc As ValueCaption = c.SelectionItems(0)
+        Return vc.seriesIndex & "," & vc.itemIndex
+    End Function
+
+    <Fact>
+    Public Sub MovesPastTheEndWrapOrStop()
+        Assert.Equal("0,2", Selected(Sub(c) c.SelectionMoveRight(1, True)))
+        Assert.Equal("1,2", Selected(Sub(c) c.SelectionMoveRight(1, False)))
+        Assert.Equal("1,0", Selected(Sub(c) c.SelectionMoveUp(1, True)))
+    End Sub
+
+    <Fact>
+    Public Sub ChangesOfSelectedValuesAreHeldWithinTheCaps()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {1, 2, 3})
+        c.RefreshChart()
+        c.SelectionAddItem(0, 0)
+        c.SelectionAddItem(0, 2)
+        c.SelectionOpMultiply(1, 4, 0, 0, 0, 10)
+        Assert.Equal({4.0, 2, 10}, c.Values(0))
+    End Sub
+End Class
+
+Public Class DataSourceRules
+    Private Shared Function Grid() As DataGridView
+        Dim g As New DataGridView With {.AllowUserToAddRows = False}
+        For Each h In {"1", "2", "3"}
+            g.Columns.Add(h, h)
+        Next
+        For r = 0 To 2
+            g.Rows.Add(r * 10 + 1, r * 10 + 2, r * 10 + 3)
+            g.Rows(r).HeaderCell.Value = CStr(r + 5)
+        Next
+        g.Columns(1).Visible = False
+        g.Rows(1).Visible = False
+        Return g
+    End Function
+
+    <Fact>
+    Public Sub CellValuesMakeAVisibleColumnASeries()
+        Dim sf As New SeriesFactory
+        sf.AddDataFromSource(Grid, DATASOURCE_SCHEME.CELL_VALUES)
+        Assert.Equal({"1,21", "3,23"}, sf.Series.Select(Function(s) String.Join(",", s.ToArray)))
+    End Sub
+
+    <Fact>
+    Public Sub HeadersGiveXAndZOfAVisibleRowsPoints()
+        Dim sf As New SeriesFactory
+        sf.AddDataFromSource(Grid, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS)
+        Assert.Equal({"1 1 5;3 3 5", "1 21 7;3 23 7"}, sf.Series.Select(Function(s) String.Join(";", s.Cast(Of Double()).Select(Function(p) String.Join(" ", p)))))
+    End Sub
+
+    <Fact>
+    Public Sub OnlyAGridIsASource()
+        Assert.Throws(Of Exception)(Sub() Call New SeriesFactory().AddDataFromSource(New ListBox, DATASOURCE_SCHEME.CELL_VALUES))
+    End Sub
+End Class
