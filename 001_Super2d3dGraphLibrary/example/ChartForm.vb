@@ -25,11 +25,61 @@ Public Class ChartForm
         Dim xyz = style >= STYLE2D3D.STYLE3D_BAR
         chart.Title = title
         chart.Style = style
-        chart.SetDataSource(grid, If(xyz, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS, DATASOURCE_SCHEME.CELL_VALUES))
+        If PointSize() = 1 Then
+            chart.SetDataSource(grid, If(xyz, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS, DATASOURCE_SCHEME.CELL_VALUES))
+        Else
+            LoadPoints()
+            AddHandler grid.CellValueChanged, Sub() LoadPoints()
+        End If
         Dim rowHeads = rows.Skip(1).Select(Function(r) r(0)).ToArray
         chart.SeriesLegend = If(xyz, rowHeads, rows(0).Skip(1).ToArray)
         chart.ItemsLegend = If(xyz, rows(0).Skip(1).ToArray, rowHeads)
         chart.BuiltinDialogAllowed = True
+    End Sub
+
+    ''' <summary>Values a point of the style takes from the grid; 0 for a triangle mesh.</summary>
+    Private Function PointSize() As Integer
+        Select Case chart.Style
+            Case STYLE2D3D.STYLE2D_XY, STYLE2D3D.STYLE2D_XY_LINE, STYLE2D3D.STYLE2D_XY_SPLINE, STYLE2D3D.STYLE2D_SCATTER, STYLE2D3D.STYLE2D_HIGHLOW, STYLE2D3D.STYLE2D_XY_DATETIME, STYLE2D3D.STYLE2D_XY_LINE_DATETIME
+                Return 2
+            Case STYLE2D3D.STYLE2D_XY_SPLINE_DEV, STYLE2D3D.STYLE2D_BUBBLE, STYLE2D3D.STYLE2D_HIGHLOWCLOSE, STYLE2D3D.STYLE2D_GANTT
+                Return 3
+            Case STYLE2D3D.STYLE2D_CANDLESTICK
+                Return 4
+            Case STYLE2D3D.STYLE3D_XYZ_SURFACE_TRIANGLE
+                Return 0
+        End Select
+        Return 1
+    End Function
+
+    ''' <summary>
+    ''' The grid schemes give plain values or XYZ points; styles whose points hold more values take
+    ''' them from consecutive columns of each row (days from today for dates), and the triangle
+    ''' surface meshes the XYZ points.
+    ''' </summary>
+    Private Sub LoadPoints()
+        Dim sf As New SeriesFactory, n = PointSize(), d = Date.Today
+        If n = 0 Then
+            sf.AddDataFromSource(grid, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS)
+            sf.Series = {New ArrayList(sf.Series.SelectMany(Function(s) s.Cast(Of Object)).ToArray)}
+            sf.GenerateMesh()
+        End If
+        For c = 0 To If(n = 0, -1, grid.Columns.Count - n) Step Math.Max(n, 1)
+            sf.NewSerie()
+            For Each r As DataGridViewRow In grid.Rows
+                Dim v = Enumerable.Range(c, n).Select(Function(i) CDbl(r.Cells(i).Value)).ToArray
+                Select Case chart.Style
+                    Case STYLE2D3D.STYLE2D_HIGHLOW : sf.AddHighLow(v(0), v(1))
+                    Case STYLE2D3D.STYLE2D_XY_DATETIME, STYLE2D3D.STYLE2D_XY_LINE_DATETIME : sf.AddDateTimeValue(d.AddDays(v(0)), v(1))
+                    Case STYLE2D3D.STYLE2D_BUBBLE : sf.AddBubble(v(0), v(1), v(2))
+                    Case STYLE2D3D.STYLE2D_HIGHLOWCLOSE : sf.AddHighLowClose(v(0), v(1), v(2))
+                    Case STYLE2D3D.STYLE2D_GANTT : sf.AddTask(d.AddDays(v(0)), d.AddDays(v(0) + v(1)), v(2))
+                    Case STYLE2D3D.STYLE2D_CANDLESTICK : sf.AddHighLowOpenClose(v(0), v(1), v(2), v(3))
+                    Case Else : If n = 2 Then sf.AddPoint(v(0), v(1)) Else sf.AddPoint(v(0), v(1), v(2))
+                End Select
+            Next
+        Next
+        sf.ApplyTo(chart)
     End Sub
 
     <STAThread>
