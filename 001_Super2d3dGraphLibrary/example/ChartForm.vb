@@ -3,7 +3,7 @@
 ''' where data is a text file (tab-separated: first line the column headers, each later line its row
 ''' header and values) or numbers given on the command line (rows split by ";", values by ","), and
 ''' style a STYLE2D3D member name. XYZ styles read the headers as x and z. Everything else is on the
-''' chart's right-click menu.
+''' chart's right-click menu, in Spanish under a Spanish locale (e.g. LANG=es_ES.UTF-8).
 ''' </summary>
 Public Class ChartForm
     Inherits Form
@@ -24,6 +24,9 @@ Public Class ChartForm
         Controls.Add(grid)
         Dim xyz = style >= STYLE2D3D.STYLE3D_BAR
         chart.Title = title
+        chart.ShowXAxis = True
+        chart.ShowYAxis = True
+        chart.ShowZAxis = True
         chart.Style = style
         If PointSize() = 1 Then
             chart.SetDataSource(grid, If(xyz, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS, DATASOURCE_SCHEME.CELL_VALUES))
@@ -34,6 +37,7 @@ Public Class ChartForm
         Dim rowHeads = rows.Skip(1).Select(Function(r) r(0)).ToArray
         chart.SeriesLegend = If(xyz, rowHeads, rows(0).Skip(1).ToArray)
         chart.ItemsLegend = If(xyz, rows(0).Skip(1).ToArray, rowHeads)
+        If Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName = "es" Then chart.BuiltinDialogLanguage = LANGUAGE.LANG_SPANISH
         chart.BuiltinDialogAllowed = True
     End Sub
 
