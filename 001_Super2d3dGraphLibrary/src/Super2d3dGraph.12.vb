@@ -414,9 +414,9 @@ Partial Public Class Super2d3dGraph
                     strCaption = m_caption(m_HotSpotNumericFormat)
                     ' A per-point template overrides the caption. "$$y" takes the raw numeric
                     ' value, otherwise "$$" takes the formatted caption, e.g. "Sales: $$" becomes
-                    ' "Sales: 1,200". Text without "$$" replaces the caption. With no entry for
-                    ' this index the Catch below ends the tooltip.
-                    Dim txt As String = m_HotSpotToolTips(m_caption.seriesIndex)(m_caption.itemIndex)
+                    ' "Sales: 1,200". Text without "$$" replaces the caption. With no templates set
+                    ' the caption shows; with no entry for this index the Catch below ends the tooltip.
+                    Dim txt As String = If(m_HotSpotToolTips Is Nothing, "", m_HotSpotToolTips(m_caption.seriesIndex)(m_caption.itemIndex))
                     If txt <> "" Then
                         If txt.IndexOf("$$") >= 0 Then
                             If txt.IndexOf("$$y") >= 0 Then

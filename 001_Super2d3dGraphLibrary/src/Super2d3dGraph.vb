@@ -467,7 +467,7 @@ Partial Public Class Super2d3dGraph
     Friend m_DataTableAdditionalRowValues() As String
     Friend m_DataTableAdditionalRowTitle As String
     Friend m_blnAnimating As Boolean
-    Friend m_HotSpotOutlineEnabled As Boolean
+    Friend m_HotSpotOutlineEnabled As Boolean = True ' read by the tooltip and never set, so hot spots showed nothing
     Friend m_HotSpotOutlineStyle As New Pen(Color.Black, 2)
     Friend m_ItemsSelected As New ArrayList
     Friend m_MouseLastY As Integer
@@ -528,7 +528,7 @@ Partial Public Class Super2d3dGraph
     Private m_trialCounter As Integer
     Friend m_LegendColorChartSteps As Integer
     Friend m_LegendInnerPadding As Integer
-    Friend m_HotSpotLabelEnabled As Boolean
+    Friend m_HotSpotLabelEnabled As Boolean = True
     Friend m_AdditionalMarkersManager As AdditionalMarkersManager
     ''' <summary>
     ''' Jagged array, indexed by series first, then two further levels.

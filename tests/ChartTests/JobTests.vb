@@ -52,7 +52,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub ClickingAValueRaisesItsEventAndSelectsIt()
+    Public Sub AValueShowsItsTooltipWhenHoveredAndIsSelectedWhenClicked()
         Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {3, 5, 2}) With {.HotSpotsEnabled = True}
         Dim clicked As String = Nothing, over As String = Nothing
         AddHandler c.ValueClick, Sub(g, s, i) clicked = s & "," & i
@@ -61,8 +61,10 @@ Public Class JobTests
         c.Mouse(c.Spot(0, 1), c.Spot(0, 1))
         Assert.Equal("0,1", clicked)
         Assert.True(c.SelectionContains(0, 1))
+        Dim before = CType(c.Image.Clone(), Bitmap), y = c.Spot(0, 2).Y
         c.Hover(c.Spot(0, 2))
         Assert.Equal("0,2", over)
+        Assert.True(Enumerable.Range(0, 400).Count(Function(x) before.GetPixel(x, y) <> c.Image.GetPixel(x, y)) > 20)
     End Sub
 
     <Fact>
