@@ -3,7 +3,8 @@
 ''' where data is a text file (tab-separated: first line the column headers, each later line its row
 ''' header and values) or numbers given on the command line (rows split by ";", values by ","), and
 ''' style a STYLE2D3D member name. XYZ styles read the headers as x and z. Everything else is on the
-''' chart's right-click menu, in Spanish under a Spanish locale (e.g. LANG=es_ES.UTF-8).
+''' chart's right-click menu (in Spanish under a Spanish locale, e.g. LANG=es_ES.UTF-8) and the
+''' mouse: click, drag a rectangle or Ctrl-drag values; XYZ charts rotate when dragged.
 ''' </summary>
 Public Class ChartForm
     Inherits Form
@@ -37,9 +38,29 @@ Public Class ChartForm
         Dim rowHeads = rows.Skip(1).Select(Function(r) r(0)).ToArray
         chart.SeriesLegend = If(xyz, rowHeads, rows(0).Skip(1).ToArray)
         chart.ItemsLegend = If(xyz, rows(0).Skip(1).ToArray, rowHeads)
+        chart.HotSpotsEnabled = True
+        chart.EnableRectangularSelectionOnDrag = True
+        chart.EnableDragItemsWithControlKey = True
+        chart.XAxisRotationEnabled = xyz
+        chart.YAxisRotationEnabled = xyz
+        AddHandler chart.MouseDown, Sub() chart.Focus()
         If Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName = "es" Then chart.BuiltinDialogLanguage = LANGUAGE.LANG_SPANISH
         chart.BuiltinDialogAllowed = True
     End Sub
+
+    ''' <summary>
+    ''' With the chart focused, Up and Down move the selected values, Left and Right the selection.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        If Not chart.ContainsFocus Then Return MyBase.ProcessCmdKey(msg, keyData)
+        Select Case keyData
+            Case Keys.Up, Keys.Down : chart.SelectionOpAdd(0, If(keyData = Keys.Up, 1, -1))
+            Case Keys.Left : chart.SelectionMoveLeft(1, True)
+            Case Keys.Right : chart.SelectionMoveRight(1, True)
+            Case Else : Return MyBase.ProcessCmdKey(msg, keyData)
+        End Select
+        Return True
+    End Function
 
     ''' <summary>Values a point of the style takes from the grid; 0 for a triangle mesh.</summary>
     Private Function PointSize() As Integer

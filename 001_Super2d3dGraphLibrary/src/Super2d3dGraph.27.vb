@@ -184,10 +184,9 @@ Partial Public Class Super2d3dGraph
           If (m_DataSource Is Nothing) = False Then
             Try
               ' The flag is raised only while the grid cell is changed, and Finally always lowers
-              ' it, even when the row or cell index is missing. Grid rows are series and cells are
-              ' items.
+              ' it, even when the row or cell index is missing.
               m_blnDataSourceUpdating = True
-              m_DataSource.Rows(h.seriesIndex).Cells(h.itemIndex).Selected = False
+              m_DataSourceCell(h).Selected = False
             Catch ex As Exception
             Finally
               m_blnDataSourceUpdating = False
@@ -219,7 +218,7 @@ Partial Public Class Super2d3dGraph
       If (m_DataSource Is Nothing) = False Then
         Try
           m_blnDataSourceUpdating = True
-          m_DataSource.Rows(hotSpot.seriesIndex).Cells(hotSpot.itemIndex).Selected = True
+          m_DataSourceCell(hotSpot).Selected = True
         Catch ex As Exception
         Finally
           m_blnDataSourceUpdating = False

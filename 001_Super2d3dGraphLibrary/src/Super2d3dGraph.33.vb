@@ -586,6 +586,11 @@ Partial Public Class Super2d3dGraph
         m_DataSourceLoad()
     End Sub
 
+    ''' <summary>The grid cell of a value: series are columns in CELL_VALUES, rows otherwise.</summary>
+    Private Function m_DataSourceCell(ByVal vc As ValueCaption) As DataGridViewCell
+        Return If(m_DataSourceMode = DATASOURCE_SCHEME.CELL_VALUES, m_DataSource(vc.seriesIndex, vc.itemIndex), m_DataSource(vc.itemIndex, vc.seriesIndex))
+    End Function
+
     Private Sub m_DataSourceLoad()
         Dim sf As New SeriesFactory
         sf.AddDataFromSource(m_DataSource, m_DataSourceMode)

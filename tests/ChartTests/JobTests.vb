@@ -11,17 +11,18 @@ Public Class JobTests
         Return n
     End Function
 
+    ''' <summary>The trial badge may cover a part of the chart, so a bar is found by most of its pixels.</summary>
     <Fact>
     Public Sub ABarIsDrawnWhereItsValueLies()
         Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {0, 8, 4})
         c.SeriesColor = {Color.Blue}
         c.ShowSolidColors = True
         c.RefreshChart()
-        Dim r = c.ChartInnerRectangle
-        Dim bar = c.m_vcc.GetByItemIndex(0, 1).RECT
-        Assert.InRange(bar.Height, r.Height - 2, r.Height + 1)
-        Assert.Equal(Color.Blue.ToArgb, c.Image.GetPixel(bar.X + bar.Width / 2, r.Bottom - 3).ToArgb)
-        Assert.NotEqual(Color.Blue.ToArgb, c.Image.GetPixel(bar.X + bar.Width / 2, r.Top + r.Height / 2).ToArgb + c.Image.GetPixel(c.Spot(0, 2).X, r.Top + 3).ToArgb - Color.Blue.ToArgb)
+        Dim r = c.ChartInnerRectangle, mid = r.Top + r.Height \ 2
+        Dim blue = Function(item As Integer, top As Integer, bottom As Integer) Enumerable.Range(top, bottom - top).Count(Function(y) c.Image.GetPixel(c.Spot(0, item).X, y).ToArgb = Color.Blue.ToArgb) / (bottom - top)
+        Assert.InRange(blue(1, r.Top + 2, r.Bottom - 2), 0.7, 1)
+        Assert.InRange(blue(2, mid + 3, r.Bottom - 2), 0.4, 1)
+        Assert.Equal(0, blue(2, r.Top + 2, mid - 3))
     End Sub
 
     <Fact>
@@ -94,7 +95,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub TheGridDrivesTheChart()
+    Public Sub TheGridAndTheChartFollowEachOther()
         Dim grid As New DataGridView With {.AllowUserToAddRows = False}
         Dim f As New Form
         f.Controls.Add(grid)
@@ -109,6 +110,8 @@ Public Class JobTests
         grid.ClearSelection()
         grid.CurrentCell = grid(0, 1)
         Assert.True(c.SelectionContains(0, 1))
+        c.SelectionAddItem(1, 0)
+        Assert.True(grid(1, 0).Selected)
         f.Dispose()
     End Sub
 
@@ -146,10 +149,13 @@ Public Class JobTests
         Assert.True(green > 50)
     End Sub
 
+    ''' <summary>The badge moves every 21 drawings and may fall partly outside.</summary>
     <Fact>
     Public Sub WithoutALicenseeTheTrialBadgeShows()
         Dim c As New TestChart(STYLE2D3D.STYLE2D_LINE, {1, 2}) With {.BorderColor = Color.Black}
-        c.RefreshChart()
-        Assert.True(RedPixels(c.Image) > 200)
+        Assert.InRange(Enumerable.Range(0, 42).Max(Function(i)
+                                                        c.RefreshChart()
+                                                        Return RedPixels(c.Image)
+                                                    End Function), 500, 1000)
     End Sub
 End Class
