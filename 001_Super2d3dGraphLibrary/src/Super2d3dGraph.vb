@@ -515,7 +515,7 @@ Partial Public Class Super2d3dGraph
     ''' back is late-bound.
     ''' </summary>
     Private m_blnHasDragged As Object
-    Private m_blnSelectionClearOnMouseClick As Boolean
+    Private m_blnSelectionClearOnMouseClick As Boolean = True ' read and never set: a plain click is to replace the selection
     Friend m_SeriesPointColor() As Color
     Friend m_XAxisValues() As Double
     Friend m_YAxisValues() As Double

@@ -62,6 +62,8 @@ Public Class JobTests
         c.Mouse(c.Spot(0, 1), c.Spot(0, 1))
         Assert.Equal("0,1", clicked)
         Assert.True(c.SelectionContains(0, 1))
+        c.Mouse(c.Spot(0, 0), c.Spot(0, 0))
+        Assert.False(c.SelectionContains(0, 1))
         Dim before = CType(c.Image.Clone(), Bitmap), y = c.Spot(0, 2).Y
         c.Hover(c.Spot(0, 2))
         Assert.Equal("0,2", over)
