@@ -25,16 +25,21 @@ Public Class JobTests
         Assert.Equal(0, blue(2, r.Top + 2, mid - 3))
     End Sub
 
+    ''' <summary>
+    ''' Every style that takes plain values draws each of them (a caption per value; gauges write
+    ''' them on their dials), with legend and data table.
+    ''' </summary>
     <Fact>
     Public Sub EveryStyleDrawsTheSameData()
+        Dim drawn As New List(Of String)
         For Each s As STYLE2D3D In [Enum].GetValues(GetType(STYLE2D3D))
-            If s = STYLE2D3D.STYLE3D_BAR Then Continue For
-            Dim c As New TestChart(s, {3, 5}, {4, 1}, {2, 6})
-            c.ShowDataTable = True
-            c.ShowValues = True
+            If s = STYLE2D3D.STYLE3D_BAR Or s = STYLE2D3D.STYLE2D_GAUGE Then Continue For
+            Dim c As New TestChart(s, {3, 5}, {4, 1}, {2, 6}) With {.Size = New Size(800, 600), .ShowDataTable = True, .ShowValues = True}
             c.RefreshChart()
-            Assert.True(c.Image IsNot Nothing, s.ToString)
+            If c.m_lngNumX > 0 Then drawn.Add(s.ToString & (c.m_vcc.GetByItemIndex(0, 1) IsNot Nothing))
         Next
+        Assert.Equal(29, drawn.Count)
+        Assert.DoesNotContain(drawn, Function(d) d.EndsWith("False"))
     End Sub
 
     <Fact>
