@@ -391,7 +391,7 @@ Partial Public Class Super2d3dGraph
     Friend m_DataTableHeight As Long
     Friend m_HotSpotToolTips() As ArrayList
     Friend m_ItemsColor() As List(Of Color)
-    Friend m_blnPermisoEscrituraDisco As Boolean = True ' read by the menu and never set, so its Save submenu never showed
+    Friend m_blnPermisoEscrituraDisco As Boolean = True
     Friend m_blnItemsLegendSet As Boolean
     Friend m_GridLineStyle As New Pen(Color.LightGray)
     Friend m_dblShowValuesMin As Double = Double.MinValue
@@ -467,7 +467,7 @@ Partial Public Class Super2d3dGraph
     Friend m_DataTableAdditionalRowValues() As String
     Friend m_DataTableAdditionalRowTitle As String
     Friend m_blnAnimating As Boolean
-    Friend m_HotSpotOutlineEnabled As Boolean = True ' read by the tooltip and never set, so hot spots showed nothing
+    Friend m_HotSpotOutlineEnabled As Boolean = True
     Friend m_HotSpotOutlineStyle As New Pen(Color.Black, 2)
     Friend m_ItemsSelected As New ArrayList
     Friend m_MouseLastY As Integer
@@ -515,7 +515,7 @@ Partial Public Class Super2d3dGraph
     ''' back is late-bound.
     ''' </summary>
     Private m_blnHasDragged As Object
-    Private m_blnSelectionClearOnMouseClick As Boolean = True ' read and never set: a plain click is to replace the selection
+    Private m_blnSelectionClearOnMouseClick As Boolean = True
     Friend m_SeriesPointColor() As Color
     Friend m_XAxisValues() As Double
     Friend m_YAxisValues() As Double
