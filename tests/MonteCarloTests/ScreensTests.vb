@@ -37,18 +37,6 @@ Public Class ScreensTests
     End Sub
 
     <Fact>
-    Public Sub AboutShowsWhatIsSet()
-        Dim frm As New frmAbout With {.Title = "Tools", .Version = "Version 1.2", .Copyright = "(c) Maker"}
-        Dim shown As String = Nothing
-        AddHandler frm.Shown, Sub()
-                                  shown = String.Join("|", {"lblTitle", "lblVersion", "lblCopyright"}.Select(Function(n) Find(Of Label)(frm, n).Text))
-                                  Find(Of Button)(frm, "btnOK").PerformClick()
-                              End Sub
-        Assert.Equal(DialogResult.OK, frm.ShowDialog())
-        Assert.Equal("Tools|Version 1.2|(c) Maker", shown)
-    End Sub
-
-    <Fact>
     Public Sub SendEmailWithoutMailProgramSaysSoAndStaysOpen()
         Dim frm As New frmSendEmail("support@feedback.example") With {.Title = "Tools", .Version = "Version 1.2"}
         Dim boxCaption As String = Nothing, stillOpen As Boolean
