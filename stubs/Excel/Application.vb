@@ -81,14 +81,15 @@ Public MustInherit Class _Application
         End Get
     End Property
 
-    ''' <summary>Automatic recalculates after each change (and when set back with changes pending); manual waits for Calculate.</summary>
+    ''' <summary>Automatic recalculates after each change and when it is set back from manual, as Excel does; manual waits for Calculate.</summary>
     Public Property Calculation As XlCalculation
         Get
             Return Mode
         End Get
         Set(value As XlCalculation)
+            Dim wasManual = Mode <> XlCalculation.xlCalculationAutomatic
             Mode = value
-            If Mode = XlCalculation.xlCalculationAutomatic AndAlso Dirty Then Calculate()
+            If Mode = XlCalculation.xlCalculationAutomatic AndAlso (Dirty OrElse wasManual) Then Calculate()
         End Set
     End Property
 

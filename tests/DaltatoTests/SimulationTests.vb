@@ -16,7 +16,8 @@ Public Class SimulationTests
         Assert.True(effects(1).NonLinear)
     End Sub
 
-    ''' <summary>Fewer than 10 values drop the output; a non-numeric output at the median stops the run.</summary>
+    ''' <summary>Fewer than 10 values drop the output; a non-numeric output at the median stops the run. Either way the
+    ''' sheet is recalculated at the end, so the random cells hold new draws, not their medians.</summary>
     <Theory>
     <InlineData("=B1*2", "9", "No valid data set generated during simulation. Please revise your model.")>
     <InlineData("=B1*A5", "100", "The output function(s) in 'Sheet1!C1' produce(s) non-numeric output. Please revise your model and/or list of outputs.")>
@@ -24,6 +25,7 @@ Public Class SimulationTests
         Formulas("A5", "abc", "B1", "=NORMALRAND(10,2)", "C1", output)
         Assert.Empty(Simulate("C1", iterations))
         Assert.Equal(message, Seen.Last())
+        Assert.NotEqual(10.0, Sheet.Range("B1").Value)
     End Sub
 
     <Fact>
