@@ -29,6 +29,8 @@ Public Class ChartForm
         chart.ShowYAxis = True
         chart.ShowZAxis = True
         chart.Style = style
+        ' The library leaves the date format of the x axis to its caller; its default "N" is a number format.
+        If style = STYLE2D3D.STYLE2D_XY_DATETIME OrElse style = STYLE2D3D.STYLE2D_XY_LINE_DATETIME OrElse style = STYLE2D3D.STYLE2D_GANTT Then chart.XAxisNumericFormat = "d"
         If PointSize() = 1 Then
             chart.SetDataSource(grid, If(xyz, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS, DATASOURCE_SCHEME.CELL_VALUES))
         Else
@@ -36,7 +38,9 @@ Public Class ChartForm
             AddHandler grid.CellValueChanged, Sub() LoadPoints()
         End If
         Dim rowHeads = rows.Skip(1).Select(Function(r) r(0)).ToArray
-        chart.SeriesLegend = If(xyz, rowHeads, rows(0).Skip(1).ToArray)
+        ' One name a series: the headers of the columns its points take.
+        Dim heads = rows(0).Skip(1).ToArray, n = Math.Max(PointSize(), 1)
+        chart.SeriesLegend = If(xyz, rowHeads, Enumerable.Range(0, heads.Length \ n).Select(Function(i) String.Join("/", heads.Skip(i * n).Take(n))).ToArray)
         chart.ItemsLegend = If(xyz, rows(0).Skip(1).ToArray, rowHeads)
         chart.HotSpotsEnabled = True
         chart.EnableRectangularSelectionOnDrag = True

@@ -983,6 +983,12 @@ Partial Public Class Super2d3dGraph
             PointStyle = STYLEPOINT.STYLEPOINT_RECTANGLE
         ElseIf S = "Triangles" Or S = "Triángulos" Then
             PointStyle = STYLEPOINT.STYLEPOINT_TRIANGLE
+        ElseIf S = "Filled Circles" Or S = "Círculos Rellenos" Then
+            PointStyle = STYLEPOINT.STYLEPOINT_CIRCLE_FILLED
+        ElseIf S = "Filled Squares" Or S = "Cuadrados Rellenos" Then
+            PointStyle = STYLEPOINT.STYLEPOINT_SQUARE_FILLED
+        ElseIf S = "Filled Triangles" Or S = "Triángulos Rellenos" Then
+            PointStyle = STYLEPOINT.STYLEPOINT_TRIANGLE_FILLED
         End If
     End Sub
 

@@ -38,13 +38,28 @@ Public Class JobTests
             c.RefreshChart()
             If c.m_lngNumX > 0 Then drawn.Add(s.ToString & (c.m_vcc.GetByItemIndex(0, 1) IsNot Nothing))
         Next
-        Assert.Equal(29, drawn.Count)
+        ' The date and Gantt styles take dates, with a date format for their x axis (the default "N" is a number format).
+        For Each s In {STYLE2D3D.STYLE2D_XY_DATETIME, STYLE2D3D.STYLE2D_XY_LINE_DATETIME, STYLE2D3D.STYLE2D_GANTT}
+            Dim c As New Super2d3dGraph With {.Size = New Size(800, 600), .Style = s, .XAxisNumericFormat = "d", .ShowValues = True}
+            Dim sf As New SeriesFactory
+            sf.NewSerie()
+            For i = 0 To 1
+                If s = STYLE2D3D.STYLE2D_GANTT Then sf.AddTask(Date.Today.AddDays(i), Date.Today.AddDays(i + 2), 0.5) Else sf.AddDateTimeValue(Date.Today.AddDays(i), i + 1)
+            Next
+            sf.ApplyTo(c)
+            drawn.Add(s.ToString & (c.m_vcc.GetByItemIndex(0, 1) IsNot Nothing))
+        Next
+        Assert.Equal(32, drawn.Count)
         Assert.DoesNotContain(drawn, Function(d) d.EndsWith("False"))
     End Sub
 
     <Fact>
     Public Sub MenuChangesTheLookInEitherLanguage()
-        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {1, 2}) With {.BuiltinDialogAllowed = True}
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_POINT, {1, 2, 3}) With {.BuiltinDialogAllowed = True, .SeriesColor = {Color.Blue}}
+        Dim marker = Function() c.Image.GetPixel(c.m_vcc.GetByItemIndex(0, 1).X_HotSpot, c.m_vcc.GetByItemIndex(0, 1).Y_HotSpot).ToArgb = Color.Blue.ToArgb
+        Assert.False(marker())
+        c.Menu(Nothing, "Markers", "Filled Squares")
+        Assert.True(marker())
         c.Menu("Sales", "Title")
         Assert.Equal("Sales", c.Title)
         c.Menu(Nothing, "Additional calculation", "Pareto")
@@ -87,7 +102,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub ZoomNarrowsTheScaleOfAnXYChart()
-        Dim c As New Super2d3dGraph With {.Size = New Size(400, 300), .Style = STYLE2D3D.STYLE2D_XY, .BuiltinDialogAllowed = True}
+        Dim c As New Super2d3dGraph With {.Size = New Size(400, 300), .Style = STYLE2D3D.STYLE2D_SCATTER, .BuiltinDialogAllowed = True}
         Dim sf As New SeriesFactory
         sf.NewSerie() : sf.AddPoint(0, 0) : sf.AddPoint(10, 20)
         sf.ApplyTo(c)
