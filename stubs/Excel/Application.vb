@@ -3,7 +3,7 @@
 Public MustInherit Class _Application
     Friend ReadOnly Functions As New Dictionary(Of String, Tuple(Of String(), Func(Of Object(), Object)))(StringComparer.OrdinalIgnoreCase)
     Private Mode As XlCalculation = XlCalculation.xlCalculationAutomatic
-    Private Dirty, Calculating As Boolean
+    Private Calculating As Boolean
     Private Handle As Integer
     Private Window As WinForms.Form
 
@@ -89,7 +89,7 @@ Public MustInherit Class _Application
         Set(value As XlCalculation)
             Dim wasManual = Mode <> XlCalculation.xlCalculationAutomatic
             Mode = value
-            If Mode = XlCalculation.xlCalculationAutomatic AndAlso (Dirty OrElse wasManual) Then Calculate()
+            If Mode = XlCalculation.xlCalculationAutomatic AndAlso wasManual Then Calculate()
         End Set
     End Property
 
@@ -126,13 +126,11 @@ Public MustInherit Class _Application
         Finally
             Calculating = False
         End Try
-        Dirty = False
         RaiseEvent AfterCalculate()
     End Sub
 
     ''' <summary>After a change: automatic recalculates; manual evaluates only the formulas just entered, as Excel does.</summary>
     Friend Sub Changed(sheet As Worksheet, formulas As IEnumerable(Of Long))
-        Dirty = True
         If Calculating Then Return
         If Mode = XlCalculation.xlCalculationAutomatic Then
             Calculate()
