@@ -736,6 +736,7 @@ Partial Public Class Super2d3dGraph
     ''' overload.
     ''' </summary>
     Public Sub RefreshChart(ByVal canvas As Bitmap)
+        m_surface = canvas
         m_RefreshGraph(canvas)
     End Sub
 

@@ -162,9 +162,9 @@ Public Class JobTests
         c.RefreshChart()
         Assert.Equal(2, c.ChartCount)
         Assert.Matches("^(begin )+after$", calls)
-        Dim img = c.Image, green = 0
-        For x = 0 To img.Width - 1
-            For y = 0 To img.Height - 1
+        Dim img = c.Image, green = 0, r = c.ChartInnerRectangle
+        For x = r.Left To r.Right - 1
+            For y = r.Top To r.Bottom - 1
                 If img.GetPixel(x, y).ToArgb = Color.Lime.ToArgb Then green += 1
             Next
         Next
