@@ -235,6 +235,9 @@ Public Class CustomGraphics
 
     Public Sub ResetTransform()
         _transform = False
+        _angle = 0.0F
+        _dx = 0.0F
+        _dy = 0.0F
         _g.ResetTransform()
     End Sub
 
@@ -301,8 +304,12 @@ Public Class CustomGraphics
             ' The SVG receives the full bounds, while the raster shape is inset by the pen width.
             _svg.DrawRectangleRounded(borderColor, backColor, p.GetBounds())
         End If
-        _g.FillPath(New SolidBrush(backColor), p)
-        _g.DrawPath(New Pen(borderColor), p)
+        Using backBrush As New SolidBrush(backColor)
+            _g.FillPath(backBrush, p)
+        End Using
+        Using borderPen As New Pen(borderColor)
+            _g.DrawPath(borderPen, p)
+        End Using
     End Sub
 
     Public Sub FillRoundedRectangle(ByVal pen As Pen, ByVal brush As LinearGradientBrush, ByVal p As GraphicsPath)
@@ -327,7 +334,8 @@ Public Class CustomGraphics
         ' Adjust for pen width.
         bounds = RectangleF.Inflate(bounds, -outlineWidth, -outlineWidth)
         ' Ensure that a line cap does not interfere with the corners.
-        outlinePen.EndCap = CType((outlinePen.StartCap = LineCap.Round), LineCap)
+        outlinePen.StartCap = LineCap.Round
+        outlinePen.EndCap = LineCap.Round
         ' Use a path to create a rectangle with rounded corners.
         Dim path As GraphicsPath = New GraphicsPath()
         ' Four 90-degree arcs run clockwise from the top-left. cornerRadius is the size of each
@@ -339,9 +347,13 @@ Public Class CustomGraphics
         path.CloseAllFigures()
 
         ' Fill the interior.
-        _g.FillPath(New SolidBrush(fillColor), path)
+        Using fillBrush As New SolidBrush(fillColor)
+            _g.FillPath(fillBrush, path)
+        End Using
         ' Outline.
         _g.DrawPath(outlinePen, path)
+        path.Dispose()
+        outlinePen.Dispose()
     End Sub
 
 
