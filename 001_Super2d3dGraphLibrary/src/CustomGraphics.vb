@@ -37,6 +37,9 @@ Friend Class Area3dRenderer
 		' c2 as passed, alpha included. The sixth argument is c2 and the seventh c1.
 		m_CalculateColorRamp(c1, c2, c1a, c2a)
 
+		Dim brDepth As New LinearGradientBrush(rColor, c1a, c2a, LinearGradientMode.Vertical)
+		Dim brFront As New LinearGradientBrush(rColor, c1, c2, LinearGradientMode.Vertical)
+
 		If points(0).Y >= points(1).Y Then
 			p1.StartFigure()
 			p1.AddLine(points(1).X, points(1).Y, points(1).X + dx, points(1).Y - dy)
@@ -44,7 +47,7 @@ Friend Class Area3dRenderer
 			p1.AddLine(points(2).X + dx, points(2).Y - dy, points(2).X, points(2).Y)
 			p1.CloseFigure()
 
-			g.FillPath(New LinearGradientBrush(rColor, c1a, c2a, LinearGradientMode.Vertical), p1)
+			g.FillPath(brDepth, p1)
 
 			p2.StartFigure()
 			p2.AddLine(points(2).X, points(2).Y, points(2).X + dx, points(2).Y - dy)
@@ -52,11 +55,11 @@ Friend Class Area3dRenderer
 			p2.AddLine(points(2).X + dx, points(3).Y - dy, points(3).X, points(3).Y)
 			p2.CloseFigure()
 
-			g.FillPath(New LinearGradientBrush(rColor, c1a, c2a, LinearGradientMode.Vertical), p2)
+			g.FillPath(brDepth, p2)
 
 			' The front polygon is filled after the depth faces so it covers them where they
 			' overlap.
-			g.FillPolygon(New LinearGradientBrush(rColor, c1, c2, LinearGradientMode.Vertical), points)
+			g.FillPolygon(brFront, points)
 
 			' The full top-face outline is drawn when points(2) is lower on screen than
 			' points(1) or the edge is flatter than 45 degrees. Otherwise only the front edge
@@ -74,7 +77,7 @@ Friend Class Area3dRenderer
 			p1.AddLine(points(2).X + dx, points(2).Y - dy, points(2).X, points(2).Y)
 			p1.CloseFigure()
 
-			g.FillPath(New LinearGradientBrush(rColor, c1a, c2a, LinearGradientMode.Vertical), p1)
+			g.FillPath(brDepth, p1)
 
 			p2.StartFigure()
 			p2.AddLine(points(2).X, points(2).Y, points(2).X + dx, points(2).Y - dy)
@@ -82,7 +85,7 @@ Friend Class Area3dRenderer
 			p2.AddLine(points(2).X + dx, points(3).Y - dy, points(3).X, points(3).Y)
 			p2.CloseFigure()
 
-			g.FillPath(New LinearGradientBrush(rColor, c1a, c2a, LinearGradientMode.Vertical), p2)
+			g.FillPath(brDepth, p2)
 
 			' In this branch an extra face joins the depth edge at points(0) to the one at
 			' points(3).
@@ -92,9 +95,9 @@ Friend Class Area3dRenderer
 			bordes.AddLine(points(2).X + dx, points(3).Y - dy, points(3).X, points(3).Y)
 			bordes.CloseFigure()
 
-			g.FillPath(New LinearGradientBrush(rColor, c1a, c2a, LinearGradientMode.Vertical), bordes)
+			g.FillPath(brDepth, bordes)
 
-			g.FillPolygon(New LinearGradientBrush(rColor, c1, c2, LinearGradientMode.Vertical), points)
+			g.FillPolygon(brFront, points)
 
 		End If
 
@@ -105,6 +108,13 @@ Friend Class Area3dRenderer
 		ElseIf blnUltimo Then
 			g.DrawLine(pen_bordes, points(2).X, points(2).Y, points(3).X, points(3).Y)
 		End If
+
+		brDepth.Dispose()
+		brFront.Dispose()
+		p1.Dispose()
+		p2.Dispose()
+		bordes.Dispose()
+		pen_bordes.Dispose()
 
 
 	End Sub
@@ -217,10 +227,18 @@ Friend Class Cylinder3dRenderer
 				ret.SurroundColors = New Color() {c1}
 				ret.CenterColor = c2
 				g.FillEllipse(ret, rCoord)
+				ret.Dispose()
+				rf.Dispose()
 			Else
-				g.DrawEllipse(New Pen(New LinearGradientBrush(rCoord, c1, c2, LinearGradientMode.Horizontal)), rCoord)
+				Using ringBrush As New LinearGradientBrush(rCoord, c1, c2, LinearGradientMode.Horizontal)
+					Using ringPen As New Pen(ringBrush)
+						g.DrawEllipse(ringPen, rCoord)
+					End Using
+				End Using
 			End If
 		Next
+		pen.Dispose()
+		bordes.Dispose()
 	End Sub
 End Class
 
