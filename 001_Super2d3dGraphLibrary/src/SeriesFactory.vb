@@ -208,6 +208,7 @@ Public Class SeriesFactory
 			For i = 1 To n_series - 1
 				'Determina el número de puntos de la serie
 				n_puntos = Me.arrSeries(i).Count
+				If Me.arrToolTips(i) Is Nothing Then Me.arrToolTips(i) = New ArrayList
 				'Completa los tooltips del resto de series con nulos hasta alcanzar el número
 				Do While Me.arrToolTips(i).Count < n_puntos
 					Me.arrToolTips(i).Add("$$")
@@ -237,6 +238,7 @@ Public Class SeriesFactory
 		'Miramos si hay que añadir alguna serie nueva a la estructura de colores
 		If Me.arrColors.Length < n_series Then
 			ReDim Preserve Me.arrColors(n_series)
+			If Me.arrColors(n_series - 1) Is Nothing Then Me.arrColors(n_series - 1) = New List(Of Color)
 		End If
 		'Determina el número de puntos de la serie
 		n_puntos = Me.arrSeries(n_series - 1).Count
@@ -435,12 +437,13 @@ Public Class SeriesFactory
 		Dim mySQLquery As String = "SELECT Series, X, Y, Z FROM [Sheet1$]"
 
 		Dim myCommand As New OleDb.OleDbCommand(mySQLquery, myConnection)
-		Dim myDataReader As OleDb.OleDbDataReader
+		Dim myDataReader As OleDb.OleDbDataReader = Nothing
 
 		Dim serieIndex, last As Integer
 		Dim x, y, z As Double
 		Dim ex As Exception
 
+		Try
 		myConnection.Open()
 		myDataReader = myCommand.ExecuteReader()
 
@@ -466,8 +469,10 @@ Public Class SeriesFactory
 
 		Loop
 
-		myDataReader.Close()
-		myConnection.Close()
+		Finally
+			If myDataReader IsNot Nothing Then myDataReader.Close()
+			myConnection.Close()
+		End Try
 
 		' Hasta aquí lo copiado
 
@@ -481,7 +486,11 @@ Public Class SeriesFactory
 		For i = 0 To last
 			' Crea series hasta que exista la serie i
 			Do While Me.arrSeries.Length <= i
+				' Series 0 is set aside so that an empty series 0 does not stop NewSerie.
+				Dim serie0 As ArrayList = Me.arrSeries(0)
+				Me.arrSeries(0) = Nothing
 				Me.NewSerie()
+				Me.arrSeries(0) = serie0
 			Loop
 			' Por cada serie, recorre todos los elementos de la colección recién generada
 			For Each orderdData In col
