@@ -15,12 +15,16 @@ Partial Public Class Super2D3dGraph
 
     Select Case m_PointStyle
       Case STYLEPOINT.STYLEPOINT_RECTANGLE
-        _g.FillRectangle(New SolidBrush(col), rec)
-        _g.DrawRectangle(New Pen(Color.Black), rec)
+        Using br As New SolidBrush(col), pn As New Pen(Color.Black)
+          _g.FillRectangle(br, rec)
+          _g.DrawRectangle(pn, rec)
+        End Using
 
       Case STYLEPOINT.STYLEPOINT_CIRCLE
-        _g.FillEllipse(New SolidBrush(col), rec)
-        _g.DrawEllipse(New Pen(Color.Black), rec)
+        Using br As New SolidBrush(col), pn As New Pen(Color.Black)
+          _g.FillEllipse(br, rec)
+          _g.DrawEllipse(pn, rec)
+        End Using
 
       Case STYLEPOINT.STYLEPOINT_TRIANGLE
         ' The triangle spans m_PointSize, while the square and circle span twice that. For
@@ -29,8 +33,10 @@ Partial Public Class Super2D3dGraph
             {New PointF(posx, CSng(posy - (m_PointSize / 2))), _
             New PointF(CSng(posx + (m_PointSize / 2)), CSng(posy + (m_PointSize / 2))), _
             New PointF(CSng(posx - (m_PointSize / 2)), CSng(posy + (m_PointSize / 2)))}
-        _g.FillPolygon(New SolidBrush(col), pts)
-        _g.DrawPolygon(New Pen(Color.Black), pts)
+        Using br As New SolidBrush(col), pn As New Pen(Color.Black)
+          _g.FillPolygon(br, pts)
+          _g.DrawPolygon(pn, pts)
+        End Using
 
     End Select
   End Sub
@@ -123,9 +129,9 @@ Partial Public Class Super2D3dGraph
     ' Use the largest square that fits r, centred along its longer side. For example, 400x200
     ' gives a 200 square starting 100 from the left.
     If r.Width > r.Height Then
-      r2 = New Rectangle(CType(r.Width / 2 - r.Height / 2, Integer), r.Top, r.Height, r.Height)
+      r2 = New Rectangle(CType(r.Left + r.Width / 2 - r.Height / 2, Integer), r.Top, r.Height, r.Height)
     Else
-      r2 = New Rectangle(r.Left, CInt(r.Height / 2 - r.Width / 2), r.Width, r.Width)
+      r2 = New Rectangle(r.Left, CInt(r.Top + r.Height / 2 - r.Width / 2), r.Width, r.Width)
     End If
 
     Dim tmpOffset As Long
@@ -235,11 +241,14 @@ Partial Public Class Super2D3dGraph
             r2.Offset(CInt(Math.Cos(tmpdbl1) * r2.Width * 0.1), CInt(Math.Sin(tmpdbl1) * r2.Height * 0.1))
           End If
         End If
-        _g.FillPie(New LinearGradientBrush(r2, tmpcolor1, tmpcolor2, LinearGradientMode.Vertical), r2, tmpstartangle, tmpsweepangle)
+        Using br As New LinearGradientBrush(r2, tmpcolor1, tmpcolor2, LinearGradientMode.Vertical)
+          _g.FillPie(br, r2, tmpstartangle, tmpsweepangle)
+        End Using
 
-        Dim p As Pen = New Pen(Color.Black, 2)
-        p.LineJoin = LineJoin.Bevel
-        _g.DrawPie(p, r2, tmpstartangle, tmpsweepangle)
+        Using p As Pen = New Pen(Color.Black, 2)
+          p.LineJoin = LineJoin.Bevel
+          _g.DrawPie(p, r2, tmpstartangle, tmpsweepangle)
+        End Using
 
         r2 = r3
 
@@ -303,9 +312,9 @@ Partial Public Class Super2D3dGraph
     sf.LineAlignment = StringAlignment.Center
 
     If r.Width > r.Height Then
-      r2 = New Rectangle(CType(r.Width / 2 - r.Height / 2, Integer), r.Top, r.Height, r.Height)
+      r2 = New Rectangle(CType(r.Left + r.Width / 2 - r.Height / 2, Integer), r.Top, r.Height, r.Height)
     Else
-      r2 = New Rectangle(r.Left, CInt(r.Height / 2 - r.Width / 2), r.Width, r.Width)
+      r2 = New Rectangle(r.Left, CInt(r.Top + r.Height / 2 - r.Width / 2), r.Width, r.Width)
     End If
 
     Dim tmpOffset As Long
@@ -406,15 +415,19 @@ Partial Public Class Super2D3dGraph
           End If
         End If
 
-        Dim tmpPath As GraphicsPath = New GraphicsPath()
-        tmpPath.AddArc(r2, tmpstartangle, tmpsweepangle)
-        Dim r5 As Rectangle = New Rectangle(CInt(r2.Left + r2.Width / 2 - m_intHoleSize), CInt(r2.Top + r2.Height / 2 - m_intHoleSize), m_intHoleSize * 2, m_intHoleSize * 2)
-        tmpPath.AddArc(r5, tmpstartangle + tmpsweepangle, -tmpsweepangle)
-        tmpPath.CloseFigure()
-        _g.g.FillPath(New LinearGradientBrush(r2, tmpcolor1, tmpcolor2, LinearGradientMode.Vertical), tmpPath)
+        Using tmpPath As GraphicsPath = New GraphicsPath()
+          tmpPath.AddArc(r2, tmpstartangle, tmpsweepangle)
+          Dim r5 As Rectangle = New Rectangle(CInt(r2.Left + r2.Width / 2 - m_intHoleSize), CInt(r2.Top + r2.Height / 2 - m_intHoleSize), m_intHoleSize * 2, m_intHoleSize * 2)
+          tmpPath.AddArc(r5, tmpstartangle + tmpsweepangle, -tmpsweepangle)
+          tmpPath.CloseFigure()
+          Using br As New LinearGradientBrush(r2, tmpcolor1, tmpcolor2, LinearGradientMode.Vertical)
+            _g.g.FillPath(br, tmpPath)
+          End Using
 
-        Dim p As Pen = New Pen(Color.Black, 2)
-        _g.g.DrawPath(p, tmpPath)
+          Using p As Pen = New Pen(Color.Black, 2)
+            _g.g.DrawPath(p, tmpPath)
+          End Using
+        End Using
 
         r2 = r3
 
