@@ -63,8 +63,11 @@ Partial Public Class Super2D3dGraph
             ' these three lines together and in this order so the on-screen setting is unchanged
             ' once the save returns.
             Resolution = 300
-            Image.Save(objDialogSave.FileName(), System.Drawing.Imaging.ImageFormat.Png)
-            Resolution = intResolutionPrevious
+            Try
+                Image.Save(objDialogSave.FileName(), System.Drawing.Imaging.ImageFormat.Png)
+            Finally
+                Resolution = intResolutionPrevious
+            End Try
         End If
 
     End Sub
@@ -266,10 +269,12 @@ Partial Public Class Super2D3dGraph
             ' Option Strict Off, each text part is converted implicitly to the property's type on
             ' assignment.
             Dim Parts() As String = S.Split(",")
-            XAxisScaleMinimum = Parts(0)
-            XAxisScaleMaximum = Parts(1)
-            ' Fixed mode is switched on only after both limits have been assigned.
-            XAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
+            If IsNumeric(Parts(0)) AndAlso IsNumeric(Parts(1)) Then
+                XAxisScaleMinimum = Parts(0)
+                XAxisScaleMaximum = Parts(1)
+                ' Fixed mode is switched on only after both limits have been assigned.
+                XAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
+            End If
         End If
     End Sub
 
@@ -290,9 +295,11 @@ Partial Public Class Super2D3dGraph
         End If
         If S.IndexOf(",") >= 0 Then
             Dim Parts() As String = S.Split(",")
-            YAxisScaleMinimum = Parts(0)
-            YAxisScaleMaximum = Parts(1)
-            YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
+            If IsNumeric(Parts(0)) AndAlso IsNumeric(Parts(1)) Then
+                YAxisScaleMinimum = Parts(0)
+                YAxisScaleMaximum = Parts(1)
+                YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
+            End If
         End If
     End Sub
 
@@ -446,9 +453,9 @@ Partial Public Class Super2D3dGraph
     Private Sub ContextMenu_Depth_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim S As String
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            S = InputBox("Enter depth for doughnut and pie charts (only 3D)", "Specify depth", Thickness)
+            S = InputBox("Enter depth for doughnut and pie charts (only 3D)", "Specify depth", Depth)
         Else
-            S = InputBox("Introduzca la profundidad para las gráficas tarta y doughnut (sólo 3D)", "Especificar profundidad", Thickness)
+            S = InputBox("Introduzca la profundidad para las gráficas tarta y doughnut (sólo 3D)", "Especificar profundidad", Depth)
         End If
         If IsNumeric(S) Then Depth = S
     End Sub
