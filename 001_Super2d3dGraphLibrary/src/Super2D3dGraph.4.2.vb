@@ -63,7 +63,7 @@ Partial Public Class Super2D3dGraph
                         Next j
                     Else
                         For j = 1 To lngNumY
-                            If j = 1 Or dblSumY < (Math.Abs(m_arrSeries(j - 1)(i - 1))) Then
+                            If j = 1 Or Math.Abs(dblSumY) < (Math.Abs(m_arrSeries(j - 1)(i - 1))) Then
                                 dblSumY = CDbl(m_arrSeries(j - 1)(i - 1))
                             End If
                         Next j
@@ -207,6 +207,7 @@ Partial Public Class Super2D3dGraph
                 ' colours swapped.
                 lineargradientBrush.SetSigmaBellShape(0.5)
                 _g.FillRectangle(lineargradientBrush, RectBackground)
+                lineargradientBrush.Dispose()
 
             Case STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT_TUBULAR_INVERTED
 
@@ -221,8 +222,10 @@ Partial Public Class Super2D3dGraph
 
                 lineargradientBrush.SetSigmaBellShape(0.5)
                 _g.FillRectangle(lineargradientBrush, RectBackground)
+                lineargradientBrush.Dispose()
 
         End Select
+        If brshBack IsNot Nothing Then brshBack.Dispose()
 
     End Sub
 
