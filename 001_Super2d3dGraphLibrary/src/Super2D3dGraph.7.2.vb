@@ -198,9 +198,8 @@ Partial Public Class Super2D3dGraph
 
                 zz = m_arrSeries(i).GetEnumerator
                 While zz.MoveNext
-                    ' Any exception skips the value silently. The advance to the next slot is
-                    ' inside the Try, so after a skipped value the following values each move up
-                    ' one slot.
+                    ' Any exception skips the value silently. The slot still advances for a
+                    ' skipped value, so the following values keep their places.
                     Try
                         j = CLng((zz.Current - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Width - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Width)
                         ' A negative length starts the rectangle at baseline + j and uses -j as
@@ -218,7 +217,7 @@ Partial Public Class Super2D3dGraph
                         lngY += lngBarThicknessWithMargin
 
                     Catch ex As Exception
-
+                        lngY += lngBarThicknessWithMargin
                     End Try
                 End While
             Next
@@ -238,20 +237,28 @@ Partial Public Class Super2D3dGraph
                     j = CLng((zz.Current - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Width - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Width)
                     If j < 0 Then
                         rect = New Rectangle(lngOriginY + j, lngY, -j, lngBarThickness)
-                        _g.FillRectangle(New LinearGradientBrush(rect, clrShadowPR, clrLevel, LinearGradientMode.Horizontal), rect)
+                        Using gbBar As New LinearGradientBrush(rect, clrShadowPR, clrLevel, LinearGradientMode.Horizontal)
+                            _g.FillRectangle(gbBar, rect)
+                        End Using
                     Else
                         If j = 0 Then j = 1
                         rect = New Rectangle(lngOriginY, lngY, j, lngBarThickness)
-                        _g.FillRectangle(New LinearGradientBrush(rect, clrLevel, clrShadowPR, LinearGradientMode.Horizontal), rect)
+                        Using gbBar As New LinearGradientBrush(rect, clrLevel, clrShadowPR, LinearGradientMode.Horizontal)
+                            _g.FillRectangle(gbBar, rect)
+                        End Using
                     End If
 
                     ' Thin bars get no border, since a 2 px pen would cover most of them.
-                    If rect.Height > 5 Then _g.DrawRectangle(New Pen(Color.Black, 2), rect)
+                    If rect.Height > 5 Then
+                        Using penBorder As New Pen(Color.Black, 2)
+                            _g.DrawRectangle(penBorder, rect)
+                        End Using
+                    End If
 
                     'Show value
                     If m_blnShowValues Then
                         If j < 0 Then
-                            m_vcc.AddCaption(New ValueCaption(rect.Left - 10, CInt(rect.Top + rect.Height / 2), rect, CStr(zz.Current), rect.Left - j, CInt(rect.Top + rect.Height / 2)))
+                            m_vcc.AddCaption(New ValueCaption(rect.Left - 10, CInt(rect.Top + rect.Height / 2), rect, CStr(zz.Current), rect.Left, CInt(rect.Top + rect.Height / 2)))
                         Else
                             m_vcc.AddCaption(New ValueCaption(rect.Right + 20, CInt(rect.Top + rect.Height / 2), rect, CStr(zz.Current), rect.Right, CInt(rect.Top + rect.Height / 2)))
                         End If
@@ -260,7 +267,7 @@ Partial Public Class Super2D3dGraph
                     lngY += lngBarThicknessWithMargin
 
                 Catch ex As Exception
-
+                    lngY += lngBarThicknessWithMargin
                 End Try
             End While
 
