@@ -136,6 +136,8 @@ Partial Public Class Super2D3dGraph
                             pthGrBrushBackShadow.SurroundColors = New Color() {colorLighter}
                             pthGrBrushBackShadow.CenterColor = colorDarkerFill
                             Me._g.FillBubble(pthGrBrushBackShadow, rectBubbleShadow)
+                            pthGrBrushBackShadow.Dispose()
+                            p.Dispose()
                         End If
 
                         Dim p1 As New GraphicsPath
@@ -148,6 +150,8 @@ Partial Public Class Super2D3dGraph
                         pthGrBrushBack.SurroundColors = New Color() {colorDarker}
                         pthGrBrushBack.CenterColor = colorLighterFill
                         Me._g.FillBubble(pthGrBrushBack, rectBubble)
+                        pthGrBrushBack.Dispose()
+                        p1.Dispose()
                     Else
                         Me._g.FillBubble(New SolidBrush(Color.White), rectBubble)
                     End If
@@ -277,8 +281,10 @@ Partial Public Class Super2D3dGraph
                     rect = New Rectangle(x11, r.Bottom - aux(indexSerie), w, h)
                     ' The vertical gradient runs from the darker colour at the top to the lighter
                     ' colour at the bottom.
-                    _g.FillRectangle(New Drawing2D.LinearGradientBrush(rect, colorDarker, colorLighterFill, LinearGradientMode.Vertical), rect)
-                    _g.DrawRectangle(New Pen(Color.Black, 2), rect)
+                    Using gb As New Drawing2D.LinearGradientBrush(rect, colorDarker, colorLighterFill, LinearGradientMode.Vertical), bp As New Pen(Color.Black, 2)
+                        _g.FillRectangle(gb, rect)
+                        _g.DrawRectangle(bp, rect)
+                    End Using
 
                     'draw value
                     If m_blnShowValues Or m_blnHotSpots Then
@@ -289,6 +295,7 @@ Partial Public Class Super2D3dGraph
                     x11 = x11 + doubleW
 
                 Catch ex As Exception
+                    x11 = x11 + doubleW
                     MessageBox.Show(ex.ToString)
                 End Try
             Next v
@@ -397,6 +404,7 @@ Partial Public Class Super2D3dGraph
                     x11 = x11 + doubleW
 
                 Catch ex As Exception
+                    x11 = x11 + doubleW
                     MessageBox.Show(ex.ToString)
                 End Try
             Next v
@@ -419,6 +427,7 @@ Partial Public Class Super2D3dGraph
         Dim dx As Single
         Dim sf As New StringFormat
         Dim cpen As Pen
+        Dim blnPrev As Boolean
 
         If m_lngNumX = 0 Then Exit Sub
 
@@ -432,19 +441,21 @@ Partial Public Class Super2D3dGraph
 
         For x = 0 To i
             xPos = r.Left + dx / 2
-            ' -1 marks that this series has no previous point yet, so no segment is drawn to the
-            ' first point.
+            ' blnPrev stays False until this series has a previous point, so no segment is drawn to
+            ' the first point.
             y0 = -1
+            blnPrev = False
             For Each v In m_arrSeries(x) ' each item of a sub-array
                 Try
                     y = (v - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - (m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height)
-                    If y0 <> -1 Then
+                    If blnPrev Then
                         ' Colour comes from m_arrSeriesColor. Only dash style and width come from
                         ' m_arrSeriesLineStyle.
                         cpen = New Pen(m_arrSeriesColor(x))
                         cpen.DashStyle = m_arrSeriesLineStyle(x).DashStyle
                         cpen.Width = m_arrSeriesLineStyle(x).Width
                         _g.drawLine(cpen, CInt(xPos - dx), y1 - y0, xPos, y1 - y)
+                        cpen.Dispose()
                     End If
 
                     If m_blnShowValues Or m_blnHotSpots Then
@@ -458,8 +469,11 @@ Partial Public Class Super2D3dGraph
 
                     End If
                     y0 = y
+                    blnPrev = True
                     xPos = xPos + dx
                 Catch ex As Exception
+                    xPos = xPos + dx
+                    blnPrev = False
                 End Try
             Next v
         Next x
@@ -475,6 +489,7 @@ Partial Public Class Super2D3dGraph
                         m_DrawPoint(xPos, y1 - y, m_arrSeriesColor(x))
                         xPos = xPos + dx
                     Catch ex As Exception
+                        xPos = xPos + dx
                     End Try
                 Next v
             Next x

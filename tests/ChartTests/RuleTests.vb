@@ -10,6 +10,14 @@ Public Class ScaleRules
         Assert.Equal({2.0, 8}, Scale(c))
         c.YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
         Assert.Equal({0.0, 8}, Scale(c))
+        ' A chart given an empty series takes it without throwing and draws no columns.
+        Assert.Equal(0, New TestChart(STYLE2D3D.STYLE2D_BAR, New Double() {}).m_lngNumX)
+        ' A gauge whose minimum starts at zero takes its maximum from its values.
+        Dim g As New Super2d3dGraph With {.Size = New Size(400, 300), .Style = STYLE2D3D.STYLE2D_GAUGE, .YAxisScaleMode = SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO}
+        Dim sf As New SeriesFactory
+        sf.NewSerie() : sf.AddValue(3) : sf.AddValue(8)
+        sf.ApplyTo(g)
+        Assert.Equal({0.0, 8}, {g.m_GaugesMin(0), g.m_GaugesMax(0)})
     End Sub
 
     <Fact>
@@ -28,6 +36,33 @@ Public Class ScaleRules
         sf.NewSerie() : sf.AddPoint(1, 5, 2) : sf.AddPoint(4, -1, 9)
         sf.ApplyTo(c)
         Assert.Equal({1.0, 4, -1, 5, 2, 9}, {c.XAxisScaleMinimumCalculated, c.XAxisScaleMaximumCalculated, c.YAxisScaleMinimumCalculated, c.YAxisScaleMaximumCalculated, c.ZAxisScaleMinimumCalculated, c.ZAxisScaleMaximumCalculated})
+        ' An empty series between two others is left out.
+        sf.NewSerie() : sf.NewSerie() : sf.AddPoint(2, 20, 3) : sf.AddPoint(3, 7, 4)
+        sf.ApplyTo(c)
+        Assert.Equal({1.0, 4, -1, 20, 2, 9}, {c.XAxisScaleMinimumCalculated, c.XAxisScaleMaximumCalculated, c.YAxisScaleMinimumCalculated, c.YAxisScaleMaximumCalculated, c.ZAxisScaleMinimumCalculated, c.ZAxisScaleMaximumCalculated})
+    End Sub
+End Class
+
+''' <summary>Where a style draws its values, whatever the plot area's shape or the number of points.</summary>
+Public Class DrawingRules
+    <Fact>
+    Public Sub ADoughnutTallerThanWideIsDrawnInsideThePlotArea()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_DOUGHNUT, {3, 5, 2}) With {.Size = New Size(300, 500), .ShowValues = True}
+        c.RefreshChart()
+        Dim r = c.ChartInnerRectangle
+        For i = 0 To 2
+            Dim b = c.m_vcc.GetByItemIndex(0, i).PATH.GetBounds()
+            Assert.InRange(b.Left, r.Left - 1, r.Right + 1)
+            Assert.InRange(b.Right, r.Left - 1, r.Right + 1)
+            Assert.InRange(b.Top, r.Top - 1, r.Bottom + 1)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub A3DLineWithOnePointIsDrawn()
+        Dim c As New TestChart(STYLE2D3D.STYLE3D_LINE, {5}) With {.ShowValues = True}
+        c.RefreshChart()
+        Assert.NotNull(c.m_vcc.GetByItemIndex(0, 0))
     End Sub
 End Class
 
