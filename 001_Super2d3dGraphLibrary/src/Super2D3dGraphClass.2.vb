@@ -131,9 +131,13 @@ Partial Public Class Super2D3dGraph
                         ' Side layers use the darker, half-transparent shade colors; only the
                         ' top face uses c1 and c2. The doughnut does the same.
                         If k > 0 Then
-                            _g.g.FillPie(New LinearGradientBrush(r2, c1a, c2a, LinearGradientMode.Vertical), r2, startAngle, -sweepAngle)
+                            Using br As New LinearGradientBrush(r2, c1a, c2a, LinearGradientMode.Vertical)
+                                _g.g.FillPie(br, r2, startAngle, -sweepAngle)
+                            End Using
                         Else
-                            _g.g.FillPie(New LinearGradientBrush(r2, c1, c2, LinearGradientMode.Vertical), r2, startAngle, -sweepAngle)
+                            Using br As New LinearGradientBrush(r2, c1, c2, LinearGradientMode.Vertical)
+                                _g.g.FillPie(br, r2, startAngle, -sweepAngle)
+                            End Using
                         End If
 
                         ' The outline goes on the deepest layer only. Middle layers get
@@ -141,7 +145,9 @@ Partial Public Class Super2D3dGraph
                         ' vertical edges.
                         If k = m_intDepth Then
                             'borde del pie
-                            _g.g.DrawPie(New Pen(Color.Black), r2, startAngle, -sweepAngle)
+                            Using pn As New Pen(Color.Black)
+                                _g.g.DrawPie(pn, r2, startAngle, -sweepAngle)
+                            End Using
                         ElseIf k = 0 Then
                             ' Captions are queued once per item, on the top-face pass, at the
                             ' slice's middle angle 10 pixels outside the rim. Unnamed items
@@ -347,7 +353,7 @@ Partial Public Class Super2D3dGraph
 
 
                             'dibujamos el primer y ultimo radio de pie
-                            If gp.PointCount > 0 And ptx1 <> 0 And pty1 <> 0 And ptx2 <> 0 And pty2 <> 1 Then
+                            If gp.PointCount > 0 And ptx1 <> 0 And pty1 <> 0 And ptx2 <> 0 And pty2 <> 0 Then
                                 ' Each end of the outer arc, taken from gp, is joined to the
                                 ' matching inner end: the outer point at startAngle to
                                 ' ptx2/pty2, and the one at startAngle - sweepAngle to
@@ -363,6 +369,7 @@ Partial Public Class Super2D3dGraph
                             _g.g.DrawArc(New Pen(Color.Black), r5, startAngle, -0.01)
                             _g.g.DrawArc(New Pen(Color.Black), r5, startAngle - sweepAngle, -0.01)
                         End If
+                        gp2.Dispose()
 
                         'resto lo dibujado 
                         startAngle = startAngle - sweepAngle
