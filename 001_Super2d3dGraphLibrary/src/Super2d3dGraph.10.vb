@@ -113,7 +113,10 @@ Partial Public Class Super2d3dGraph
                         ' between the outer edge and the central circle.
                         path.AddArc(sliceCircleRect, startAngle + sweepAngle, -sweepAngle)
                         path.CloseFigure()
-                        _g.g.FillPath(New System.Drawing.SolidBrush(SliceColor), path)
+                        Using sliceBrush As New System.Drawing.SolidBrush(SliceColor)
+                            _g.g.FillPath(sliceBrush, path)
+                        End Using
+                        path.Dispose()
                         r = oldr
                         startAngle = startAngle + sweepAngle
                     Next
@@ -280,9 +283,10 @@ Partial Public Class Super2d3dGraph
                             m_DrawRectShadow(rectElem, c2, c4)
                         Next
                     End If
+                Catch ex As Exception
+                Finally
                     current += 1
                     currR += 1
-                Catch ex As Exception
                 End Try
             End While
         Next
@@ -311,7 +315,9 @@ Partial Public Class Super2d3dGraph
                                 currToticks += 1
                             End If
                             rectElem = New Rectangle(CInt(currFromTicks), CInt(hi + rowPadding), CInt(currToticks - currFromTicks), CInt(dh - rowPadding * 2))
-                            _g.FillRectangle(New System.Drawing.Drawing2D.LinearGradientBrush(rectElem, c1, c3, LinearGradientMode.Horizontal), rectElem)
+                            Using barBrush As New System.Drawing.Drawing2D.LinearGradientBrush(rectElem, c1, c3, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(barBrush, rectElem)
+                            End Using
                             _g.DrawRectangle(m_arrSeriesBorderStyle(k), rectElem)
                             'Per calcolare la lunghezza normalizzata della barra si esegue:
                             '       la (vera) durata della singola occorrenza item/(la (vera) durata totale)
@@ -347,9 +353,10 @@ Partial Public Class Super2d3dGraph
                             End If
                         Next
                     End If
+                Catch ex As Exception
+                Finally
                     current += 1
                     currR += 1
-                Catch ex As Exception
                 End Try
             End While
         Next
@@ -363,7 +370,9 @@ Partial Public Class Super2d3dGraph
                 Dim rf As New RectangleF(r.Left, r.Top, CSng(dx1 - r.Left), r.Height)
                 _g.FillRectangle(m_SurfaceBrushStyle, rf)
             End If
-            _g.DrawLine(New Pen(Color.Black, 2), CSng(dx1), r.Top, CSng(dx1), r.Bottom)
+            Using todayPen As New Pen(Color.Black, 2)
+                _g.DrawLine(todayPen, CSng(dx1), r.Top, CSng(dx1), r.Bottom)
+            End Using
             'Now write the today date
             Dim fx As New System.Drawing.StringFormat
             fx.FormatFlags = StringFormatFlags.DirectionVertical
