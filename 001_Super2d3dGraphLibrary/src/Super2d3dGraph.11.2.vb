@@ -128,13 +128,12 @@ Partial Public Class Super2D3dGraph
 
                         End If
 
-                        l_sngX = l_sngX + l_dblWidth
-
-
                     Catch ex As Exception
                         '            'Division by zero
                         '            'Let point go to Zero
                     End Try
+
+                    l_sngX = l_sngX + l_dblWidth
 
                 Next
 
@@ -163,7 +162,7 @@ Partial Public Class Super2D3dGraph
                     _g.RotateTransform(-45)
                     l_rctText = New RectangleF(0, 0, l_rctText.Width, l_rctText.Height)
                 End If
-                _g.DrawString(m_arrItemsLegend(l_lngDrawing), m_XAxisValuesFont, New SolidBrush(Color.Black), l_rctText, l_Format)
+                _g.DrawString(m_arrItemsLegend(l_lngDrawing), m_XAxisValuesFont, Brushes.Black, l_rctText, l_Format)
                 ' This undoes the rotation, so the next label starts from untransformed
                 ' coordinates.
                 _g.ResetTransform()
@@ -277,15 +276,14 @@ Partial Public Class Super2D3dGraph
 
                         End If
 
-                        ' The x position advances one whole slot per value, so series stay aligned
-                        ' column by column.
-                        l_lngX = l_lngX + CLng(l_dblWidth)
-
-
                     Catch ex As Exception
                         '            'Division by zero
                         '            'Let point go to Zero
                     End Try
+
+                    ' The x position advances one whole slot per value, so series stay aligned
+                    ' column by column.
+                    l_lngX = l_lngX + CLng(l_dblWidth)
 
                 Next
 
@@ -310,7 +308,7 @@ Partial Public Class Super2D3dGraph
                     _g.RotateTransform(-45)
                     l_rctText = New RectangleF(0, 0, l_rctText.Width, l_rctText.Height)
                 End If
-                _g.DrawString(m_arrItemsLegend(l_lngDrawing), m_XAxisValuesFont, New SolidBrush(Color.Black), l_rctText, l_Format)
+                _g.DrawString(m_arrItemsLegend(l_lngDrawing), m_XAxisValuesFont, Brushes.Black, l_rctText, l_Format)
                 _g.ResetTransform()
             Next l_lngDrawing
         End If
@@ -428,7 +426,7 @@ Partial Public Class Super2D3dGraph
                     _g.RotateTransform(-45)
                     l_rctText = New RectangleF(0, 0, l_rctText.Width, l_rctText.Height)
                 End If
-                _g.DrawString(m_arrItemsLegend(l_intDrawing), m_XAxisValuesFont, New SolidBrush(Color.Black), l_rctText, l_Format)
+                _g.DrawString(m_arrItemsLegend(l_intDrawing), m_XAxisValuesFont, Brushes.Black, l_rctText, l_Format)
                 _g.ResetTransform()
             Next l_intDrawing
         End If
@@ -540,7 +538,7 @@ Partial Public Class Super2D3dGraph
                     _g.RotateTransform(-45)
                     l_rctText = New RectangleF(0, 0, l_rctText.Width, l_rctText.Height)
                 End If
-                _g.DrawString(m_arrItemsLegend(l_intDrawing), m_XAxisValuesFont, New SolidBrush(Color.Black), l_rctText, l_Format)
+                _g.DrawString(m_arrItemsLegend(l_intDrawing), m_XAxisValuesFont, Brushes.Black, l_rctText, l_Format)
                 _g.ResetTransform()
             Next l_intDrawing
         End If
@@ -649,13 +647,12 @@ Partial Public Class Super2D3dGraph
 
                         End If
 
-                        l_dblX = l_dblX + l_lngHeigthBase
-
-
                     Catch ex As Exception
                         '            'Division by zero
                         '            'Let point go to Zero
                     End Try
+
+                    l_dblX = l_dblX + l_lngHeigthBase
 
                 Next
 
@@ -681,7 +678,7 @@ Partial Public Class Super2D3dGraph
                     _g.RotateTransform(-45)
                     l_rctText = New RectangleF(0, 0, l_rctText.Width, l_rctText.Height)
                 End If
-                _g.DrawString(m_arrItemsLegend(CInt(l_lngDrawing)), m_XAxisValuesFont, New SolidBrush(Color.Black), l_rctText, l_Format)
+                _g.DrawString(m_arrItemsLegend(CInt(l_lngDrawing)), m_XAxisValuesFont, Brushes.Black, l_rctText, l_Format)
                 _g.ResetTransform()
             Next l_lngDrawing
         End If
@@ -720,7 +717,7 @@ Partial Public Class Super2D3dGraph
 
         l_intNumberOfSeries = UBound(m_arrSeries)
         'Width calculation
-        l_dblWidth = CLng((r.Width - m_sngSlantX) / (m_lngNumX - 1))
+        l_dblWidth = CLng((r.Width - m_sngSlantX) / System.Math.Max(m_lngNumX - 1, 1))
 
         m_DrawGrid3d_Start(r, l_dblWidth, False)
 
@@ -743,16 +740,16 @@ Partial Public Class Super2D3dGraph
             m_CalculateColorRamp(l_lngDrawing, l_sngColorLight, l_sngColor, l_sngColorDark, l_sngColor2, False)
 
 
-            ' -1 marks that no earlier point exists in this series, so the first value only
-            ' records its height.
-            l_dblSerieLastHeigth = -1
+            ' A count of zero marks that no earlier point exists in this series, so the first
+            ' value only records its height.
+            l_lngValue = 0
 
             For Each l_svdValue In m_arrSeries(CInt(l_lngDrawing))
 
                 Try
                     l_dblSeriesHeigth = CLng((((l_svdValue - m_dblSeriesMinY) / m_dblSeriesRangeY) * (r.Height - m_sngSlantY)) - ((m_dblSeriesMiddleY / m_dblSeriesRangeY) * (r.Height - m_sngSlantY)))
 
-                    If l_dblSerieLastHeigth <> -1 Then 'Do not draw the first point
+                    If l_lngValue > 0 Then 'Do not draw the first point
                         ' The rectangle runs from the previous point at its top left to this point
                         ' at its bottom right. Its height is negative when the line climbs.
                         l_rct = New RectangleF(l_dblX - l_dblWidth, l_dblHeigth - l_dblSerieLastHeigth, l_dblWidth, l_dblSerieLastHeigth - l_dblSeriesHeigth)
@@ -760,22 +757,23 @@ Partial Public Class Super2D3dGraph
                     End If
 
                     If m_blnShowValues Or m_blnHotSpots = True Then
-                        If l_lngValue < 0 Then
-                            m_vcc.AddCaption(New ValueCaption(CInt(l_rct.Left + l_rct.Width / 2), CInt(l_rct.Top - l_lngValue + 10), CStr(l_svdValue)))
+                        If l_dblSeriesHeigth < 0 Then
+                            m_vcc.AddCaption(New ValueCaption(CInt(l_dblX), CInt(l_dblHeigth - l_dblSeriesHeigth + 10), CStr(l_svdValue)))
                         Else
-                            m_vcc.AddCaption(New ValueCaption(CInt(l_rct.Left + l_rct.Width / 2), CInt(l_rct.Top - 10), CStr(l_svdValue)))
+                            m_vcc.AddCaption(New ValueCaption(CInt(l_dblX), CInt(l_dblHeigth - l_dblSeriesHeigth - 10), CStr(l_svdValue)))
                         End If
                     End If
                     l_dblSerieLastHeigth = l_dblSeriesHeigth
-
-                    ' The x position advances even for the first point, so the first segment ends
-                    ' one step to the right.
-                    l_dblX = l_dblX + l_dblWidth
+                    l_lngValue = l_lngValue + 1
 
                 Catch ex As Exception
                     '            'Division by zero
                     '            'Let point go to Zero
                 End Try
+
+                ' The x position advances even for the first point, so the first segment ends
+                ' one step to the right.
+                l_dblX = l_dblX + l_dblWidth
             Next
 
         Next
@@ -798,7 +796,7 @@ Partial Public Class Super2D3dGraph
                     _g.RotateTransform(-45)
                     l_rctText = New RectangleF(0, 0, l_rctText.Width, l_rctText.Height)
                 End If
-                _g.DrawString(m_arrItemsLegend(CInt(l_lngDrawing)), m_XAxisValuesFont, New SolidBrush(Color.Black), l_rctText, l_Format)
+                _g.DrawString(m_arrItemsLegend(CInt(l_lngDrawing)), m_XAxisValuesFont, Brushes.Black, l_rctText, l_Format)
                 _g.ResetTransform()
             Next l_lngDrawing
         End If
