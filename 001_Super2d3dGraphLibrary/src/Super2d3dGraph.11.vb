@@ -230,7 +230,9 @@ Partial Public Class Super2d3dGraph
                                     Dim itemRect As Rectangle = Rectangle.FromLTRB(x, r.Bottom - (lngYValue + 1) * r.Height / lngLegendCount, _
                                                                                    r.Left + (lngXValue + 1) * lngBarWidth, y2)
 
-                                    _g.FillRectangle(New SolidBrush(itemBackColor), itemRect)
+                                    Using cellBrush As New SolidBrush(itemBackColor)
+                                        _g.FillRectangle(cellBrush, itemRect)
+                                    End Using
 
                                     ' The next cell's colour comes from the parity of x+y.
                                     ' Even rows start with the principal colour and odd rows
@@ -412,7 +414,6 @@ Partial Public Class Super2d3dGraph
                     Dim linRectLabel As New RectangleF(r.Left + i * lngBarWidth + dblCellWidth / 2 - intW / 2, r.Bottom + 10, intW, 250)
 
                     _g.DrawString(CStr(lblXValue), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), linRectLabel, sfX)
-                    i += 1
                 Next
             End If
         End If
@@ -767,7 +768,13 @@ Partial Public Class Super2d3dGraph
                 m_surface.Width <> intImageW OrElse _
                 m_surface.Height <> intImageH Then
 
+                ' Only a bitmap this control made is disposed: RefreshChart(canvas) and Image hand it
+                ' bitmaps that others own.
+                If m_surface IsNot Nothing AndAlso m_surface Is m_surfaceOwn Then
+                    m_surface.Dispose()
+                End If
                 m_surface = New Bitmap(intImageW, intImageH, PixelFormat.Format32bppPArgb)
+                m_surfaceOwn = m_surface
                 m_surface.SetResolution(m_lngResolution, m_lngResolution)
 
             End If

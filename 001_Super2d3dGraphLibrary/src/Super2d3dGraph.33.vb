@@ -301,7 +301,7 @@ Partial Public Class Super2d3dGraph
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim c As New Super2d3dGraph
-        Dim own() As String = {"components", "_HScrollBar1", "_m_DataSource", "m_Charts", "_g", "m_surface", "timerZoom", "m_vcc"}
+        Dim own() As String = {"components", "_HScrollBar1", "_m_DataSource", "m_Charts", "_g", "m_surface", "m_surfaceOwn", "timerZoom", "m_vcc"}
         For Each f As System.Reflection.FieldInfo In GetType(Super2d3dGraph).GetFields(System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.DeclaredOnly)
             If Array.IndexOf(own, f.Name) < 0 And Not GetType([Delegate]).IsAssignableFrom(f.FieldType) Then f.SetValue(c, f.GetValue(Me))
         Next

@@ -253,6 +253,7 @@ Partial Public Class Super2d3dGraph
     Friend m_dblSeriesRangeZ As Double
     Friend m_dblSeriesMiddleZ As Double
     Friend m_surface As Bitmap
+    Friend m_surfaceOwn As Bitmap
     Friend m_strTitle As String = "Title"
     Friend m_strLegendCaption As String = "Legend"
     Friend m_arrSeriesLegend() As String
