@@ -77,7 +77,9 @@ Partial Public Class Super2D3dGraph
             mAnimateOne(index, index, style, 1)
             index += 100 / intFrames
             With New ImageQuantization.OctreeQuantizer(255, 8)
-                .Quantize(Me.Image).Save(memOneImg, Imaging.ImageFormat.Gif)
+                Using imgFrame As Image = .Quantize(Me.Image)
+                    imgFrame.Save(memOneImg, Imaging.ImageFormat.Gif)
+                End Using
             End With
 
             chartbytes = memOneImg.ToArray
@@ -100,13 +102,13 @@ Partial Public Class Super2D3dGraph
             binOut.Write(chartbytes, 799, chartbytes.Length - 800)
 
             If intIndex = intFrames Then
-                binOut.Write(";")
+                binOut.Write(CByte(59))
             End If
             memOneImg.SetLength(0)
         Next
 
         imgOutput = System.Drawing.Image.FromStream(memOutput)
-        binOut.Close()
+        binOut.Flush()
         ' Just return result
         Return imgOutput
 
