@@ -121,8 +121,11 @@ Partial Public Class Super2d3dGraph
             ' layer and Invalidate.
             If m_Charts.Count > 1 And Not m_blnCompositing Then
                 m_blnCompositing = True
-                Me.m_RefreshComposite()
-                m_blnCompositing = False
+                Try
+                    Me.m_RefreshComposite()
+                Finally
+                    m_blnCompositing = False
+                End Try
             ElseIf IsArray(m_arrSeries) Then
 
                 'dibujamos la leyenda
@@ -460,23 +463,24 @@ Partial Public Class Super2d3dGraph
                     End If
 
                     If m_HotSpotLabelStyle = HOTSPOT_LABEL_STYLE.CLASSIC Then
-                        Dim path As New GraphicsPath
+                        Using path As New GraphicsPath, shadowBrush As New SolidBrush(Color.FromArgb(64, 0, 0, 0)), backBrush As New SolidBrush(m_HotSpotBackColor), borderPen As New Pen(m_BorderColor), textBrush As New SolidBrush(m_HotSpotColor)
                         path.AddPolygon(myDefinitiveHotSpotPath)
 
                         ' The shadow is the same polygon shifted 3,3 at alpha 64, drawn before the
                         ' body. ResetTransform clears every transform on _g, not just this offset.
                         _g.TranslateTransform(3, 3)
-                        _g.FillPath(New SolidBrush(Color.FromArgb(64, 0, 0, 0)), path)
+                        _g.FillPath(shadowBrush, path)
                         _g.ResetTransform()
 
-                        _g.FillPolygon(New SolidBrush(m_HotSpotBackColor), myDefinitiveHotSpotPath)
-                        _g.DrawPolygon(New Pen(m_BorderColor), myDefinitiveHotSpotPath)
+                        _g.FillPolygon(backBrush, myDefinitiveHotSpotPath)
+                        _g.DrawPolygon(borderPen, myDefinitiveHotSpotPath)
 
                         If hs_left Then
-                            _g.DrawString(strCaption, myFont, New SolidBrush(m_HotSpotColor), m_caption.X_HotSpot - mySize - 20, m_caption.Y_HotSpot - 8)
+                            _g.DrawString(strCaption, myFont, textBrush, m_caption.X_HotSpot - mySize - 20, m_caption.Y_HotSpot - 8)
                         Else
-                            _g.DrawString(strCaption, myFont, New SolidBrush(m_HotSpotColor), m_caption.X_HotSpot + 25, m_caption.Y_HotSpot - 8)
+                            _g.DrawString(strCaption, myFont, textBrush, m_caption.X_HotSpot + 25, m_caption.Y_HotSpot - 8)
                         End If
+                        End Using
                     ElseIf m_HotSpotLabelStyle = HOTSPOT_LABEL_STYLE.ROUNDED_RECTANGLE Then
                         If hs_left Then
                             ' The X offset is subtracted on both sides, so a positive X moves the
@@ -486,6 +490,7 @@ Partial Public Class Super2d3dGraph
                             DrawLabel(strCaption, New PointF(m_caption.X_HotSpot + 12 + -Me.m_HotSpotLabelOffset.X, m_caption.Y_HotSpot - 8 + Me.m_HotSpotLabelOffset.Y), myFont, m_HotSpotColor, m_HotSpotBackColor, m_BorderColor, m_HotSpotLabelShadowOffset, m_HotSpotLabelShadowColor)
                         End If
                     End If
+                    myFont.Dispose()
                 End If
             Catch ex As Exception
             End Try
