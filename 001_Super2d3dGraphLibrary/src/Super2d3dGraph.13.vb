@@ -157,10 +157,12 @@ Partial Public Class Super2d3dGraph
                     ' horizontal legend. Keep both calls alike so the two legends colour the bands
                     ' the same way.
                     Dim newColor As Color = GetColorForSurfaceValue01(YValue01, Color1, Color2, SingleColor2, SingleColor1)
-                    _g.FillRectangle(New SolidBrush(newColor), rLegend)
-                    _g.DrawRectangle(m_penBlack, rLegend)
-                    rLegendText = New RectangleF(CSng(r.Left + m_intLegendHeight + 10), CSng(intElementsAreaTop), CSng(r.Width), m_intLegendHeight + 10)
-                    _g.DrawString(YValue2.ToString(Me.m_YAxisNumericFormat) & "..." & YValue1.ToString(Me.m_YAxisNumericFormat), Me.m_LegendFont, New SolidBrush(Me.m_LegendColor), rLegendText, fmt)
+                    Using brBand As New SolidBrush(newColor), brText As New SolidBrush(Me.m_LegendColor)
+                        _g.FillRectangle(brBand, rLegend)
+                        _g.DrawRectangle(m_penBlack, rLegend)
+                        rLegendText = New RectangleF(CSng(r.Left + m_intLegendHeight + 10), CSng(intElementsAreaTop), CSng(r.Width), m_intLegendHeight + 10)
+                        _g.DrawString(YValue2.ToString(Me.m_YAxisNumericFormat) & "..." & YValue1.ToString(Me.m_YAxisNumericFormat), Me.m_LegendFont, brText, rLegendText, fmt)
+                    End Using
                     ' The row pitch is the box height plus a fifth, so 15 px boxes step 18 px.
                     ' This must stay in line with the 1.2 factor in m_intLegendMaxHeight.
                     intElementsAreaTop = CInt(intElementsAreaTop + m_intLegendHeight + m_intLegendHeight / 5)
@@ -176,7 +178,7 @@ Partial Public Class Super2d3dGraph
                 For i = UBound(m_arrLegendCaptions, 1) To 0 Step -1
                     'label 
                     rLegend = New Rectangle(r.Left + 5, intElementsAreaTop, Me.m_intLegendHeight, Me.m_intLegendHeight)
-                    _g.FillRectangle(m_arrLegendColors(i), rLegend) 'Fill Rectangle.
+                    If m_arrLegendColors(i) IsNot Nothing Then _g.FillRectangle(m_arrLegendColors(i), rLegend) 'Fill Rectangle.
                     _g.DrawRectangle(m_penBlack, rLegend)
                     rLegendText = New RectangleF(CSng(r.Left + m_intLegendHeight + 10), CSng(intElementsAreaTop), CSng(r.Width), m_intLegendHeight + 10)
                     _g.DrawString(m_arrLegendCaptions(i), m_LegendFont, New SolidBrush(m_LegendColor), rLegendText, fmt)
@@ -187,7 +189,7 @@ Partial Public Class Super2d3dGraph
                 For i = 0 To UBound(m_arrLegendCaptions, 1)
                     'label 
                     rLegend = New Rectangle(r.Left + 5, intElementsAreaTop, Me.m_intLegendHeight, Me.m_intLegendHeight)
-                    _g.FillRectangle(m_arrLegendColors(i), rLegend) 'Fill Rectangle.
+                    If m_arrLegendColors(i) IsNot Nothing Then _g.FillRectangle(m_arrLegendColors(i), rLegend) 'Fill Rectangle.
                     _g.DrawRectangle(m_penBlack, rLegend)
                     rLegendText = New RectangleF(CSng(r.Left + m_intLegendHeight + 10), CSng(intElementsAreaTop), CSng(r.Width), m_intLegendHeight + 10)
                     _g.DrawString(m_arrLegendCaptions(i), m_LegendFont, New SolidBrush(m_LegendColor), rLegendText, fmt)
@@ -198,6 +200,7 @@ Partial Public Class Super2d3dGraph
         Catch ex As Exception
 
         End Try
+        fntSeriesCaptions.Dispose()
     End Sub
     Private Sub m_DrawLegendHorizontal(ByVal r As Rectangle)
         'Series and Legend captions values must be set into  m_arrLegendCaptions array 
@@ -210,7 +213,7 @@ Partial Public Class Super2d3dGraph
         fntSeriesCaptions = New Font(Me.m_LegendFont, FontStyle.Bold)
 
         ' This exit comes after the caption widths are measured and the bold font is created.
-        If m_lngNumX = 0 Then Exit Sub
+        If m_lngNumX = 0 Then fntSeriesCaptions.Dispose() : Exit Sub
 
         If m_lngStyle = STYLE2D3D.STYLE3D_XYZ_SURFACE Or _
            m_lngStyle = STYLE2D3D.STYLE3D_XYZ_SURFACE_TRIANGLE Then
@@ -265,10 +268,12 @@ Partial Public Class Super2d3dGraph
                     Dim YValue2 As Double = Me.m_dblSeriesMaxY - Me.m_dblSeriesRangeY * (i + 1) / Me.m_LegendColorChartSteps
                     Dim YValue01 As Double = ((YValue2 + YValue1) * 0.5 - Me.m_dblSeriesMinY) / Me.m_dblSeriesRangeY
                     Dim newColor As Color = GetColorForSurfaceValue01(YValue01, color1, color2, SingleColor2, SingleColor1)
-                    _g.FillRectangle(New SolidBrush(newColor), rLegend)
-                    _g.DrawRectangle(pen1, rLegend)
-                    rLegendText = New RectangleF(CSng(intLegendActualX + m_intLegendHeight + 5), rLegendText.Top, CSng(intLegendCaptionsWidth), rLegendText.Height)
-                    _g.DrawString(YValue2.ToString(Me.m_YAxisNumericFormat) & "..." & YValue1.ToString(Me.m_YAxisNumericFormat), Me.m_LegendFont, New SolidBrush(Me.m_LegendColor), rLegendText, fTmp)
+                    Using brBand As New SolidBrush(newColor), brText As New SolidBrush(Me.m_LegendColor)
+                        _g.FillRectangle(brBand, rLegend)
+                        _g.DrawRectangle(pen1, rLegend)
+                        rLegendText = New RectangleF(CSng(intLegendActualX + m_intLegendHeight + 5), rLegendText.Top, CSng(intLegendCaptionsWidth), rLegendText.Height)
+                        _g.DrawString(YValue2.ToString(Me.m_YAxisNumericFormat) & "..." & YValue1.ToString(Me.m_YAxisNumericFormat), Me.m_LegendFont, brText, rLegendText, fTmp)
+                    End Using
                     ' This advance must match the per-item term in TotalLegendAreaWidth, or the
                     ' row will no longer be centred.
                     intLegendActualX = CInt(intLegendActualX + (intLegendCaptionsWidth + 20 + m_intLegendHeight))
@@ -278,7 +283,7 @@ Partial Public Class Super2d3dGraph
                 For i = 0 To UBound(m_arrLegendCaptions, 1)
                     'label 
                     rLegend = New Rectangle(intLegendActualX, CInt(rLegendText.Top + rLegendText.Height / 2 - m_intLegendHeight / 2), Me.m_intLegendHeight, Me.m_intLegendHeight)
-                    _g.FillRectangle(m_arrLegendColors(i), rLegend) 'Fill Rectangle.
+                    If m_arrLegendColors(i) IsNot Nothing Then _g.FillRectangle(m_arrLegendColors(i), rLegend) 'Fill Rectangle.
                     _g.DrawRectangle(pen1, rLegend)
                     rLegendText = New RectangleF(CSng(intLegendActualX + m_intLegendHeight + 5), rLegendText.Top, CSng(intLegendCaptionsWidth), rLegendText.Height)
                     _g.DrawString(m_arrLegendCaptions(i), m_LegendFont, New SolidBrush(Me.m_LegendColor), rLegendText, fTmp)
@@ -288,6 +293,7 @@ Partial Public Class Super2d3dGraph
         Catch ex As Exception
 
         End Try
+        fntSeriesCaptions.Dispose()
     End Sub
 
     <Description("Calcula el ancho máximo de la leyenda para la gráfica indicada (composición)")> _
@@ -302,9 +308,9 @@ Partial Public Class Super2d3dGraph
             strTmp = m_dblSeriesMinY.ToString(Me.m_YAxisNumericFormat) & "..." & m_dblSeriesMaxY.ToString(Me.m_YAxisNumericFormat)
             Return CInt(_g.MeasureString(strTmp, m_LegendFont).Width + 1)
         End If
-        ' The style, the items-legend flag and the pie test come from this control. Only the
+        ' The style comes from this control. The items-legend flag, the pie test and the
         ' captions are read from chart.
-        If m_blnItemsLegend And IsPie Then
+        If chart.ShowItemsLegend And chart.IsPie Then
             For lngPos = 0 To UBound(chart.ItemsLegend, 1)
                 lngtmp = CLng(_g.MeasureString(chart.m_arrItemsLegend(lngPos), m_LegendFont).Width)
                 If lngtmp > lngWidth Then
