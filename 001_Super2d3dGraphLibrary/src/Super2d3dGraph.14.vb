@@ -242,13 +242,19 @@ Partial Public Class Super2d3dGraph
                     If m_WallsBackStyle <> StyleWallBackground.STYLEWALLBACKGROUND_TRANSPARENT Then
                         If m_WallsBackStyle = StyleWallBackground.STYLEWALLBACKGROUND_SOLID Then
                             'Interior opaco
-                            _g.FillRectangle(New SolidBrush(m_WallsBackColorPrincipal), r)
+                            Using wallBrush As New SolidBrush(m_WallsBackColorPrincipal)
+                                _g.FillRectangle(wallBrush, r)
+                            End Using
                         ElseIf m_WallsBackStyle = StyleWallBackground.STYLEWALLBACKGROUND_GRADIENT Then
                             'Degradado
-                            _g.FillRectangle(New LinearGradientBrush(r, m_WallsBackColorPrincipal, m_WallsBackColorSecondary, LinearGradientMode.Vertical), r)
+                            Using wallBrush As New LinearGradientBrush(r, m_WallsBackColorPrincipal, m_WallsBackColorSecondary, LinearGradientMode.Vertical)
+                                _g.FillRectangle(wallBrush, r)
+                            End Using
                         ElseIf m_WallsBackStyle = StyleWallBackground.STYLEWALLBACKGROUND_GRADIENT_INVERTED Then
                             'Degradado invertido
-                            _g.FillRectangle(New LinearGradientBrush(r, m_WallsBackColorSecondary, m_WallsBackColorPrincipal, LinearGradientMode.Vertical), r)
+                            Using wallBrush As New LinearGradientBrush(r, m_WallsBackColorSecondary, m_WallsBackColorPrincipal, LinearGradientMode.Vertical)
+                                _g.FillRectangle(wallBrush, r)
+                            End Using
                         Else
                             ' i runs to NumDividersY to match the grid loop, but only i <
                             ' NumDividersY fills. The top divider has no band above it.
@@ -265,7 +271,9 @@ Partial Public Class Super2d3dGraph
                                     If m_WallsBackStyle = StyleWallBackground.STYLEWALLBACKGROUND_BANDS Then
                                         'Bandas
                                         rBackgound = Rectangle.FromLTRB(r.Left, r.Bottom - ((i + 1) * r.Height / m_lngNumDividersY), r.Right, iY)
-                                        _g.FillRectangle(New SolidBrush(cT), rBackgound)
+                                        Using cellBrush As New SolidBrush(cT)
+                                            _g.FillRectangle(cellBrush, rBackgound)
+                                        End Using
                                     Else
                                         'Cheques
                                         For j As Integer = 0 To m_lngNumX - 1
@@ -274,7 +282,9 @@ Partial Public Class Super2d3dGraph
                                             ' rounded. Neighbouring cells can overlap or leave a 1
                                             ' px gap.
                                             rBackgound = Rectangle.FromLTRB(iX, r.Bottom - ((i + 1) * r.Height / m_lngNumDividersY), r.Left + (j + 1) * p, iY)
-                                            _g.FillRectangle(New SolidBrush(cT), rBackgound)
+                                            Using cellBrush As New SolidBrush(cT)
+                                                _g.FillRectangle(cellBrush, rBackgound)
+                                            End Using
                                             ' The colour flips after every column, and the (j + i)
                                             ' parity shifts each row by one. The result is a
                                             ' checkerboard: row 0 starts Principal, row 1 starts
@@ -406,6 +416,9 @@ Partial Public Class Super2d3dGraph
                         ' items and 4 dividers label every 3rd item. xAcum = 0 keeps labels on the
                         ' divider lines.
                         iAcumDivX = (m_lngNumX - 1) / m_lngNumDividersX
+                        If iAcumDivX = 0 Then
+                            iAcumDivX = 1
+                        End If
                         iNumDividersX = m_lngNumDividersX
                     Else
                         ' Each category gets one slot. xAcum holds the slot width, so xAcum/2
@@ -524,7 +537,6 @@ Partial Public Class Super2d3dGraph
                                 rCaption = New RectangleF(r.Left + (i * p) + (xAcum / 2) - xSizeFAcum / 2, r.Bottom + 10, xSizeFAcum, 250)
 
                                 _g.DrawString(tx, m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rCaption, fStrF)
-                                i += 1
                             Next
                         End If
                     End If
@@ -595,7 +607,6 @@ Partial Public Class Super2d3dGraph
                                 rCaption = New RectangleF(r.Left + (i * p) + (xAcum / 2) - xSizeFAcum / 2, r.Bottom + 10, xSizeFAcum, 250)
 
                                 _g.DrawString(tx, m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rCaption, fStrF)
-                                i += 1
                             Next
                         End If
                     End If
@@ -819,7 +830,6 @@ Partial Public Class Super2d3dGraph
                                     rCaption = New RectangleF(r.Left + (i * p) + (xAcum / 2) - xSizeFAcum / 2, r.Bottom + 10, xSizeFAcum, 250)
 
                                     _g.DrawString(tx, m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rCaption, fStrF)
-                                    i += 1
                                 Next
                             End If
 
