@@ -138,7 +138,9 @@ Partial Public Class Super2d3dGraph
 
                             rctBar = New Rectangle(CInt(dblBarLeft), lngBaseY, CInt(dblWidthOfEachBar), CInt(-lngBarHeight))
                             'Fill the rectangle
-                            _g.FillRectangle(New LinearGradientBrush(rctBar, clrEndBar, clrStartBar, LinearGradientMode.Vertical), rctBar)
+                            Using lgb As New LinearGradientBrush(rctBar, clrEndBar, clrStartBar, LinearGradientMode.Vertical)
+                                _g.FillRectangle(lgb, rctBar)
+                            End Using
                         Else
 
                             If lngBarHeight = 0 Then
@@ -154,7 +156,9 @@ Partial Public Class Super2d3dGraph
                                     End If
                                 End If
                             Else
-                                _g.FillRectangle(New LinearGradientBrush(rctBar, clrStartBar, clrEndBar, LinearGradientMode.Vertical), rctBar)
+                                Using lgb As New LinearGradientBrush(rctBar, clrStartBar, clrEndBar, LinearGradientMode.Vertical)
+                                    _g.FillRectangle(lgb, rctBar)
+                                End Using
                             End If
                         End If
                         'Draw the border
@@ -190,10 +194,10 @@ Partial Public Class Super2d3dGraph
                         End If
                     End If
 
-                    intSeriesI += 1
                 Catch err2
 
                 End Try
+                intSeriesI += 1
             Next
         Next
 
@@ -283,11 +287,11 @@ Partial Public Class Super2d3dGraph
                             End If
                             rctBar = New Rectangle(CInt(dblPosX), CInt(lngBaseY - dblFirstHigh), CInt(dblWidthOfEachBar), CInt(dblFirstHigh - dblFirstLow))
                         End If
-                        m_DrawRectShadow(rctBar, clrStartBar, clrEndBar)
+                        m_DrawRectShadow(rctBar, clrStartBarShadow, clrEndBarShadow)
 
-                        dblPosX = dblPosX + (dblWidthOfEachX)
                     Catch err
                     End Try
+                    dblPosX = dblPosX + (dblWidthOfEachX)
                 Next
             Next
         End If
@@ -324,9 +328,13 @@ Partial Public Class Super2d3dGraph
 
                     ' The line between the positions of elements 0 and 1 is drawn before the body,
                     ' so the body covers whatever part of the line falls inside it.
-                    _g.DrawLine(New System.Drawing.Pen(Color.Black, 2), CSng(rctBar.Left + (rctBar.Width / 2)), CSng(lngBaseY - dblFirstClose), CSng(rctBar.Left + (rctBar.Width / 2)), CSng(lngBaseY - dblFirstOpen))
+                    Using pnStick As New System.Drawing.Pen(Color.Black, 2)
+                        _g.DrawLine(pnStick, CSng(rctBar.Left + (rctBar.Width / 2)), CSng(lngBaseY - dblFirstClose), CSng(rctBar.Left + (rctBar.Width / 2)), CSng(lngBaseY - dblFirstOpen))
+                    End Using
 
-                    _g.FillRectangle(New LinearGradientBrush(rctBar, clrEndBar, clrStartBar, LinearGradientMode.Vertical), rctBar)
+                    Using lgb As New LinearGradientBrush(rctBar, clrEndBar, clrStartBar, LinearGradientMode.Vertical)
+                        _g.FillRectangle(lgb, rctBar)
+                    End Using
 
                     'Draw the border
                     _g.DrawRectangle(m_arrSeriesBorderStyle(intSeriesI), rctBar)
@@ -350,10 +358,10 @@ Partial Public Class Super2d3dGraph
                         vc.AddZoneRectangle(rctBar)
                         m_vcc.AddCaption(vc)
                     End If
-                    intValueI += 1
-                    dblPosX = dblPosX + (dblWidthOfEachX)
                 Catch err2
                 End Try
+                intValueI += 1
+                dblPosX = dblPosX + (dblWidthOfEachX)
 
             Next
         Next
@@ -408,8 +416,10 @@ Partial Public Class Super2d3dGraph
                     ' A vertical stroke runs between the positions of elements 0 and 1. A short
                     ' tick then goes right from the centre to two thirds of the bar width at the
                     ' element 2 position.
-                    _g.DrawLine(New System.Drawing.Pen(m_arrSeriesColor(intSeriesI), 2), CSng(dblPosX + (dblWidthOfEachBar / 2)), CSng(lngBaseY - dblFirstClose), CSng(dblPosX + (dblWidthOfEachBar / 2)), CSng(lngBaseY - dblFirstOpen))
-                    _g.DrawLine(New System.Drawing.Pen(m_arrSeriesColor(intSeriesI), 2), CSng((dblPosX + (dblWidthOfEachBar / 2))), CSng(lngBaseY - dblFirstLow), CSng(dblPosX + (dblWidthOfEachBar / 1.5)), CSng(lngBaseY - dblFirstLow))
+                    Using pnLine As New System.Drawing.Pen(m_arrSeriesColor(intSeriesI), 2)
+                        _g.DrawLine(pnLine, CSng(dblPosX + (dblWidthOfEachBar / 2)), CSng(lngBaseY - dblFirstClose), CSng(dblPosX + (dblWidthOfEachBar / 2)), CSng(lngBaseY - dblFirstOpen))
+                        _g.DrawLine(pnLine, CSng((dblPosX + (dblWidthOfEachBar / 2))), CSng(lngBaseY - dblFirstLow), CSng(dblPosX + (dblWidthOfEachBar / 1.5)), CSng(lngBaseY - dblFirstLow))
+                    End Using
 
                     If m_blnShowValues Or m_blnHotSpots Then
 
@@ -424,13 +434,13 @@ Partial Public Class Super2d3dGraph
 
                     End If
 
-                    intValueI += 1
-                    dblPosX = dblPosX + (dblWidthOfEachX)
                 Catch err As Exception
-                    ' Here a failing item shows a message box and drawing moves on to the next
-                    ' item. The other charts skip a failing item without any message.
-                    MessageBox.Show(err.ToString)
+                    ' Here a failing item is written to the debug output and drawing moves on to
+                    ' the next item. The other charts skip a failing item without any message.
+                    System.Diagnostics.Debug.WriteLine(err.ToString)
                 End Try
+                intValueI += 1
+                dblPosX = dblPosX + (dblWidthOfEachX)
             Next
         Next
 
