@@ -70,12 +70,15 @@ Partial Public Class Super2d3dGraph
                     Dim rect As Rectangle
                     rect = New Rectangle(leftX + dblWID / 2 - m_sngCalcThickness(dblWID) / 2, _
                                 centerY - dblEndY, m_sngCalcThickness(dblWID), dblY)
-                    _g.FillRectangle(New LinearGradientBrush(rect, clrStart, clrEnd, LinearGradientMode.Vertical), rect)
+                    Using br As New LinearGradientBrush(rect, clrStart, clrEnd, LinearGradientMode.Vertical)
+                        _g.FillRectangle(br, rect)
+                    End Using
                     m_DrawRectShadow(rect, ls, rs)
-                    leftX += xscale
                 Catch lExc As Exception
                         ' ignore
                 End Try
+                j += 1
+                leftX += xscale
             Loop
         Next
 
@@ -111,7 +114,9 @@ Partial Public Class Super2d3dGraph
                     Dim rect As Rectangle
                     rect = New Rectangle(leftX + dblWID / 2 - m_sngCalcThickness(dblWID) / 2, _
                                 centerY - dblEndY, m_sngCalcThickness(dblWID), dblY)
-                    _g.FillRectangle(New LinearGradientBrush(rect, clrStart, clrEnd, LinearGradientMode.Vertical), rect)
+                    Using br As New LinearGradientBrush(rect, clrStart, clrEnd, LinearGradientMode.Vertical)
+                        _g.FillRectangle(br, rect)
+                    End Using
                     ' 3D border
                     _g.DrawRectangle(m_arrSeriesBorderStyle(i), rect)
 
@@ -126,11 +131,11 @@ Partial Public Class Super2d3dGraph
 
                     ' j counts bars within the series, so caption and colour indices follow item
                     ' order.
-                    j += 1
-                    leftX += xscale
                 Catch lExc As Exception
                         ' ignore
                 End Try
+                j += 1
+                leftX += xscale
             Loop
         Next
 
@@ -270,12 +275,11 @@ Partial Public Class Super2d3dGraph
                             pArr.DashStyle = m_arrSeriesLineStyle(i).DashStyle
                             pArr.Width = m_arrSeriesLineStyle(i).Width
                             _g.DrawLine(pArr, CSng(lastx), CSng(lasty), CSng(dblX), CSng(dblY))
-                            lastx = dblX
-                            lasty = dblY
+                            pArr.Dispose()
                             ' draw value
                             If (m_blnShowValues Or m_blnHotSpots) Then
                                 Dim vc As ValueCaption
-                                If lasty < dblY Then
+                                If lasty > dblY Then
                                     vc = New ValueCaption(i, j, dblX, dblY - 10, e.Current(1), dblX, dblY)
                                 Else
                                     vc = New ValueCaption(i, j, dblX, dblY + 15, e.Current(1), dblX, dblY)
@@ -283,6 +287,8 @@ Partial Public Class Super2d3dGraph
                                 vc.Caption = CDate(e.Current(0)).ToString(m_HotSpotDateTimeFormat) & ":" & CDbl(e.Current(1)).ToString(m_HotSpotNumericFormat)
                                 m_vcc.AddCaption(vc)
                             End If
+                            lastx = dblX
+                            lasty = dblY
 
                         Else
                             ' A Nothing value breaks the line, so points on either side of a gap
@@ -302,9 +308,11 @@ Partial Public Class Super2d3dGraph
                 e = m_arrSeries(i).GetEnumerator
                 Do While e.MoveNext
                     Try
+                        If Not e.Current(1) Is Nothing Then
                         dblX = (e.Current(0).Ticks - m_XAxisMinDateTime.Ticks) / lTicks * r.Width + r.Left
                         dblY = centerY - ((e.Current(1) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height)
                         DrawPoint(dblX, dblY, i)
+                        End If
                     Catch lExc As Exception
                     End Try
                 Loop
