@@ -122,6 +122,8 @@ Partial Public Class Super2d3dGraph
                             PGB_.SurroundColors = New Color() {c2}
                             PGB_.CenterColor = c4
                             _g.FillBubble(PGB_, rect)
+                            PGB_.Dispose()
+                            curveOffset.Dispose()
                         End If
 
                         Dim curveOffsetX As New GraphicsPath()
@@ -135,10 +137,16 @@ Partial Public Class Super2d3dGraph
                         PGB__X.SurroundColors = New Color() {c1}
                         PGB__X.CenterColor = c3
                         _g.FillBubble(PGB__X, rect_x)
+                        PGB__X.Dispose()
+                        curveOffsetX.Dispose()
                     Else
-                        _g.FillBubble(New SolidBrush(Color.White), rect_x)
+                        Using sb As New SolidBrush(Color.White)
+                            _g.FillBubble(sb, rect_x)
+                        End Using
                     End If
-                    _g.DrawEllipse(New Pen(Color.FromArgb(32, 0, 0, 0)), rect_x)
+                    Using p As New Pen(Color.FromArgb(32, 0, 0, 0))
+                        _g.DrawEllipse(p, rect_x)
+                    End Using
 
                     If Me.m_blnShowValues Or m_blnHotSpots Then
 
@@ -266,9 +274,9 @@ Partial Public Class Super2d3dGraph
                             m_DrawRectShadow(rect, c1, c3)
                         End If
                         AcumValue(intValue) -= dblValueY
-                        BarX += incre
                     Catch ex As Exception
                     End Try
+                    BarX += incre
                 Loop
             Next
         End If
@@ -293,6 +301,7 @@ Partial Public Class Super2d3dGraph
                         rect = New Rectangle(BarX, r.Bottom - AcumValueY(intValue), wbar, dblValueY)
                         Dim LGB_ As New LinearGradientBrush(rect, c1, c3, LinearGradientMode.Vertical)
                         _g.FillRectangle(LGB_, rect)
+                        LGB_.Dispose()
 
                         _g.DrawRectangle(Me.m_arrSeriesBorderStyle(intSerie), rect)
                         If Me.m_blnShowValues Or m_blnHotSpots Then
@@ -304,9 +313,9 @@ Partial Public Class Super2d3dGraph
                         End If
                     End If
                     AcumValueY(intValue) -= dblValueY
-                    BarX += incre
                 Catch ex As Exception
                 End Try
+                BarX += incre
             Loop
         Next
     End Sub
@@ -391,9 +400,9 @@ Partial Public Class Super2d3dGraph
                                 AcumValue(intValue) -= dblValueY
                             End If
                         End If
-                        BarX += incre
                     Catch ex As Exception
                     End Try
+                    BarX += incre
                 Loop
             Next
         End If
@@ -412,6 +421,7 @@ Partial Public Class Super2d3dGraph
                             rect = New Rectangle(CInt(BarX), r.Bottom - AcumValueY(intValue), wbar, dblValueY)
                             Dim LGB_ As New LinearGradientBrush(rect, c1, c3, LinearGradientMode.Vertical)
                             _g.FillRectangle(LGB_, rect)
+                            LGB_.Dispose()
 
                             _g.DrawRectangle(Me.m_arrSeriesBorderStyle(intSerie), rect)
                             If Me.m_blnShowValues Or m_blnHotSpots Then
@@ -420,12 +430,12 @@ Partial Public Class Super2d3dGraph
                                 cap.AddZoneRectangle(rect)
                                 m_vcc.AddCaption(cap)
                             End If
-                            AcumValueY(intValue) -= dblValueY
                         End If
+                        AcumValueY(intValue) -= dblValueY
                     End If
-                    BarX += incre
                 Catch ex As Exception
                 End Try
+                BarX += incre
             Loop
         Next
     End Sub
@@ -499,10 +509,10 @@ Partial Public Class Super2d3dGraph
 
                         oldposy = intValue
                     End If
-                    intValue_y += 1
                 Catch ex As Exception
 
                 End Try
+                intValue_y += 1
             Loop
         Next
         ' Markers are drawn after every series' lines, so no line crosses over a marker.
@@ -517,12 +527,12 @@ Partial Public Class Super2d3dGraph
 
                             DrawPoint(posx, posy - intValue, intSerie)
                         End If
-                        ' Advanced for Nothing items too, so X positions match the line pass.
-                        posx += sngHalfIncre
 
                     Catch ex As Exception
 
                     End Try
+                    ' Advanced for Nothing items too, so X positions match the line pass.
+                    posx += sngHalfIncre
                 Loop
             Next
         End If
