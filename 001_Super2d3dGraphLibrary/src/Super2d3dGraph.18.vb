@@ -44,10 +44,14 @@ Partial Public Class Super2d3dGraph
         Select Case style
             Case STYLEPOINT.STYLEPOINT_SQUARE_FILLED
                 ' Filled styles get a black outline. Outline-only styles draw in the series color.
-                _g.FillRectangle(New SolidBrush(col), r)
+                Using brush As New SolidBrush(col)
+                    _g.FillRectangle(brush, r)
+                End Using
                 _g.DrawRectangle(m_penBlack, r)
             Case STYLEPOINT.STYLEPOINT_CIRCLE_FILLED
-                _g.FillEllipse(New SolidBrush(col), r)
+                Using brush As New SolidBrush(col)
+                    _g.FillEllipse(brush, r)
+                End Using
                 _g.DrawEllipse(m_penBlack, r)
             Case STYLEPOINT.STYLEPOINT_TRIANGLE_FILLED
                 ReDim t(2)
@@ -56,14 +60,18 @@ Partial Public Class Super2d3dGraph
                 t(0) = New PointF(CSng(posx), CSng(posy - pointSize / 2))
                 t(1) = New PointF(CSng(posx + pointSize / 2), CSng(posy + pointSize / 2))
                 t(2) = New PointF(CSng(posx - pointSize / 2), CSng(posy + pointSize / 2))
-                _g.FillPolygon(New SolidBrush(col), t)
+                Using brush As New SolidBrush(col)
+                    _g.FillPolygon(brush, t)
+                End Using
                 _g.DrawPolygon(m_penBlack, t)
             Case STYLEPOINT.STYLEPOINT_SQUARE
                 Dim pen As New Pen(col)
                 _g.DrawRectangle(pen, r)
+                pen.Dispose()
             Case STYLEPOINT.STYLEPOINT_CIRCLE
                 Dim pen As New Pen(col)
                 _g.DrawEllipse(pen, r)
+                pen.Dispose()
             Case STYLEPOINT.STYLEPOINT_TRIANGLE
                 ReDim t(2)
                 t(0) = New PointF(CSng(posx), CSng(posy - pointSize / 2))
@@ -71,6 +79,7 @@ Partial Public Class Super2d3dGraph
                 t(2) = New PointF(CSng(posx - pointSize / 2), CSng(posy + pointSize / 2))
                 Dim pen As New Pen(col)
                 _g.DrawPolygon(pen, t)
+                pen.Dispose()
         End Select
     End Sub
 
@@ -239,7 +248,10 @@ Partial Public Class Super2d3dGraph
             recText.Offset(0, 2)
         End If
 
-        _g.DrawString(label, font, New SolidBrush(textColor), recText, sf)
+        Using brush As New SolidBrush(textColor)
+            _g.DrawString(label, font, brush, recText, sf)
+        End Using
+        sf.Dispose()
 
         ' The returned area is the text box only, without the padding or the shadow.
         Return recText
@@ -360,7 +372,9 @@ Partial Public Class Super2d3dGraph
                         End If
                     End If
 
-                    _g.FillPie(New System.Drawing.Drawing2D.LinearGradientBrush(pieBounds3, colorDark2, colorLight2, Drawing2D.LinearGradientMode.Vertical), pieBounds3, CSng(startAngle), CSng(DegresSeriesI))
+                    Using brush As New System.Drawing.Drawing2D.LinearGradientBrush(pieBounds3, colorDark2, colorLight2, Drawing2D.LinearGradientMode.Vertical)
+                        _g.FillPie(brush, pieBounds3, CSng(startAngle), CSng(DegresSeriesI))
+                    End Using
 
                     startAngle = startAngle + DegresSeriesI
                     i = i + 1
@@ -420,7 +434,9 @@ Partial Public Class Super2d3dGraph
                     End If
 
 
-                    _g.FillPie(New System.Drawing.Drawing2D.LinearGradientBrush(pieBounds3, colorDark, colorLight, Drawing2D.LinearGradientMode.Vertical), pieBounds3, CSng(startAngle), CSng(DegresSeriesI))
+                    Using brush As New System.Drawing.Drawing2D.LinearGradientBrush(pieBounds3, colorDark, colorLight, Drawing2D.LinearGradientMode.Vertical)
+                        _g.FillPie(brush, pieBounds3, CSng(startAngle), CSng(DegresSeriesI))
+                    End Using
                 End If
 
 
@@ -434,6 +450,7 @@ Partial Public Class Super2d3dGraph
                 ' pie.
                 pen.LineJoin = Drawing2D.LineJoin.Bevel
                 _g.DrawPie(pen, pieBounds3, CSng(startAngle), CSng(DegresSeriesI))
+                If pen IsNot m_PieBorderStyle Then pen.Dispose()
 
                 ' Add values...
                 If m_blnShowValues Or m_blnHotSpots Then
