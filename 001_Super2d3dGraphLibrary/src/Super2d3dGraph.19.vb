@@ -23,7 +23,7 @@ Partial Public Class Super2d3dGraph
             ' Wider than tall: the chart uses a square of side r.Height, centred horizontally.
             r1 = New Rectangle(r.Left + r.Width / 2 - (r.Height) / 2, r.Top, r.Height, r.Height)
         Else
-            r1 = New Rectangle(r.Left + r.Width / 2, r.Height / 2 - (r.Width) / 2, r.Width, r.Width)
+            r1 = New Rectangle(r.Left, r.Top + r.Height / 2 - (r.Width) / 2, r.Width, r.Width)
         End If
 
         Dim i As Long
@@ -52,6 +52,7 @@ Partial Public Class Super2d3dGraph
             i = 0
             For Each o As Object In CType(m_arrSeries(0), ArrayList)
                 Try
+                    sweep = 0
                     ' Slices past the end of the colour array keep the previous slice's colours.
                     If i <= UBound(m_arrSeriesColor) Then
                         If m_blnSolidColor Then
@@ -89,10 +90,14 @@ Partial Public Class Super2d3dGraph
                     g.CloseFigure()
                     Dim br0 As New Drawing2D.LinearGradientBrush(rc, shadowColor2, shadowColorD2, Drawing2D.LinearGradientMode.Vertical)
                     _g.g.FillPath(br0, g)
+                    br0.Dispose()
+                    g.Dispose()
                     rc = rd
                     st += sweep
                     i += 1
                 Catch ex As Exception
+                    st += sweep
+                    i += 1
                 End Try
             Next
         End If
@@ -101,6 +106,7 @@ Partial Public Class Super2d3dGraph
         st = 0
         For Each o As Object In m_arrSeries(0)
             Try
+                sweep = 0
                 If i <= UBound(m_arrSeriesColor) Then
                     If m_blnSolidColor Then
                         shadowColor = m_arrSeriesColor(i)
@@ -133,6 +139,8 @@ Partial Public Class Super2d3dGraph
                     _g.g.FillPath(br2, g)
                     Dim pe As New Pen(shadowColor2)
                     _g.g.DrawPath(pe, g)
+                    pe.Dispose()
+                    br2.Dispose()
 
 
                     ' r1 is restored here, so captions are placed from the unshifted ring, while
@@ -187,16 +195,20 @@ Partial Public Class Super2d3dGraph
                         End Select
                         pl.AddZonePath(g)
                         m_vcc.AddCaption(pl)
+                    Else
+                        g.Dispose()
                     End If
                 End If
-                ' st and i advance only when the slice body did not throw. A slice whose value
-                ' fails conversion uses no angle, and later slices shift onto its colour and
-                ' legend entry.
+                ' st and i advance here, and also in the Catch, so a slice that throws keeps
+                ' later slices on their own colour and legend entry. A slice whose value
+                ' fails conversion leaves sweep at 0 and uses no angle.
                 st += sweep
                 i += 1
 
             Catch ex As Exception
-                Application.DoEvents()
+                System.Diagnostics.Debug.WriteLine(ex.ToString())
+                st += sweep
+                i += 1
             End Try
         Next
 
@@ -259,6 +271,7 @@ Partial Public Class Super2d3dGraph
                 st = 90
                 For Each o As Object In m_arrSeries(z)
                     Try
+                        sweep = 0
                         If i <= UBound(m_arrSeriesColor) Then
                             ' The layers within a quarter of m_sngSlantY of the top get a smaller
                             ' ramp factor. For example, slant 40 and plq 5 give 0.2 - 0.2 * 5 / 10
@@ -297,9 +310,13 @@ Partial Public Class Super2d3dGraph
                         End If
                         ' Side layers use one colour pair, and the top face uses the other.
                         If plq > 0 Then
-                            _g.g.FillPie(New Drawing2D.LinearGradientBrush(rd, shadowColor, shadowColorD, Drawing2D.LinearGradientMode.Vertical), rd, plz, -sweep)
+                            Using brs As New Drawing2D.LinearGradientBrush(rd, shadowColor, shadowColorD, Drawing2D.LinearGradientMode.Vertical)
+                                _g.g.FillPie(brs, rd, plz, -sweep)
+                            End Using
                         Else
-                            _g.g.FillPie(New Drawing2D.LinearGradientBrush(rd, shadowColor2, shadowColorD2, Drawing2D.LinearGradientMode.Vertical), rd, plz, -sweep)
+                            Using brt As New Drawing2D.LinearGradientBrush(rd, shadowColor2, shadowColorD2, Drawing2D.LinearGradientMode.Vertical)
+                                _g.g.FillPie(brt, rd, plz, -sweep)
+                            End Using
                         End If
 
 
@@ -314,7 +331,7 @@ Partial Public Class Super2d3dGraph
 
                                 Dim cap As String
                                 Dim plxr As Double = (Math.Cos((st) * Math.PI / 180) * (r1.Width / 2))
-                                Dim plxrt As Double = (Math.Cos((st + sweep) * Math.PI / 180) * (r1.Width / 2))
+                                Dim plxrt As Double = (Math.Cos((st - sweep) * Math.PI / 180) * (r1.Width / 2))
                                 plxrt = Math.Abs(Math.Max(plxrt, plxr) - Math.Min(plxrt, plxr))
 
                                 Dim pla As Double = (Math.Cos((st - sweep / 2) * Math.PI / 180))
@@ -358,11 +375,14 @@ Partial Public Class Super2d3dGraph
                             End If
                         End If
 
-                        ' Same rule as the doughnut chart: a slice that throws does not advance st
-                        ' or i.
+                        ' Same rule as the doughnut chart: a slice that throws still advances st
+                        ' (by 0 if its value failed conversion) and i in the Catch.
                         st -= sweep
                         i += 1
                     Catch ex As Exception
+                        System.Diagnostics.Debug.WriteLine(ex.ToString())
+                        st -= sweep
+                        i += 1
                     End Try
                 Next
             Next
