@@ -227,12 +227,14 @@ Partial Public Class Super2d3dGraph
         If savedlg.ShowDialog() = DialogResult.OK Then
             'Save image to disk
             Me.Resolution = 300
-            ' Resolution must be set before Image is read, because the image saved is whatever
-            ' Image returns at 300 dpi.
-            Me.Image.Save(savedlg.FileName, ImageFormat.Png)
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                ' Resolution must be set before Image is read, because the image saved is whatever
+                ' Image returns at 300 dpi.
+                Me.Image.Save(savedlg.FileName, ImageFormat.Png)
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -259,11 +261,13 @@ Partial Public Class Super2d3dGraph
         If savedlg.ShowDialog() = DialogResult.OK Then
             'Save image to disk
             Me.Resolution = 200
-            ' This is the same as the very-high-quality export, but at 200 dpi.
-            Me.Image.Save(savedlg.FileName, ImageFormat.Png)
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                ' This is the same as the very-high-quality export, but at 200 dpi.
+                Me.Image.Save(savedlg.FileName, ImageFormat.Png)
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -289,11 +293,13 @@ Partial Public Class Super2d3dGraph
         'Save image to disk
         If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Me.Resolution = 72
-            ' The SVG text is built at 72 dpi. File.WriteAllText replaces any existing file.
-            System.IO.File.WriteAllText(SaveFileDialog1.FileName, Me.CreateSVG(True))
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                ' The SVG text is built at 72 dpi. File.WriteAllText replaces any existing file.
+                System.IO.File.WriteAllText(SaveFileDialog1.FileName, Me.CreateSVG(True))
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -319,12 +325,14 @@ Partial Public Class Super2d3dGraph
         'Save image to disk
         If SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Me.Resolution = 72
-            ' The animated GIF is built at 72 dpi with the arguments shown, then the previous
-            ' resolution is restored.
-            Me.CreateAnimatedGIF(20, 10, False, STYLEANIMATION.STYLEANIMATION_WAVE).Save(SaveFileDialog1.FileName)
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                ' The animated GIF is built at 72 dpi with the arguments shown, then the previous
+                ' resolution is restored.
+                Me.CreateAnimatedGIF(20, 10, False, STYLEANIMATION.STYLEANIMATION_WAVE).Save(SaveFileDialog1.FileName)
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -351,11 +359,13 @@ Partial Public Class Super2d3dGraph
         If savedlg.ShowDialog() = DialogResult.OK Then
             'Save image to disk
             Me.Resolution = 72
-            ' This is saved at 72 dpi, and the original resolution is restored right after.
-            Me.Image.Save(savedlg.FileName, ImageFormat.Png)
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                ' This is saved at 72 dpi, and the original resolution is restored right after.
+                Me.Image.Save(savedlg.FileName, ImageFormat.Png)
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -404,11 +414,13 @@ Partial Public Class Super2d3dGraph
         If savedlg.ShowDialog() = DialogResult.OK Then
             'Save image to disk
             Me.Resolution = res
-            ' File.WriteAllBytes replaces any existing file with the bytes from CreatePDF.
-            File.WriteAllBytes(savedlg.FileName, Me.CreatePDF(orientation, 50, True))
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                ' File.WriteAllBytes replaces any existing file with the bytes from CreatePDF.
+                File.WriteAllBytes(savedlg.FileName, Me.CreatePDF(orientation, 50, True))
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -435,12 +447,14 @@ Partial Public Class Super2d3dGraph
         If savedlg.ShowDialog() = DialogResult.OK Then
             'Save image to disk
             Me.Resolution = 200
-            ' The report-sheet export uses 200 dpi, and the 72 dpi variant below differs only in
-            ' that value.
-            File.WriteAllBytes(savedlg.FileName, Me.CreatePDF_ReportSheet(50))
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                ' The report-sheet export uses 200 dpi, and the 72 dpi variant below differs only in
+                ' that value.
+                File.WriteAllBytes(savedlg.FileName, Me.CreatePDF_ReportSheet(50))
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -467,10 +481,12 @@ Partial Public Class Super2d3dGraph
         If savedlg.ShowDialog() = DialogResult.OK Then
             'Save image to disk
             Me.Resolution = 72
-            File.WriteAllBytes(savedlg.FileName, Me.CreatePDF_ReportSheet(50))
-
-            'Restore original dpi
-            Me.Resolution = dpi
+            Try
+                File.WriteAllBytes(savedlg.FileName, Me.CreatePDF_ReportSheet(50))
+            Finally
+                'Restore original dpi
+                Me.Resolution = dpi
+            End Try
         End If
     End Sub
 
@@ -857,6 +873,7 @@ Partial Public Class Super2d3dGraph
             ' Option Strict Off, each text part is converted implicitly to the property's type on
             ' assignment.
             Dim Parts() As String = S.Split(",")
+            If Not (IsNumeric(Parts(0)) AndAlso IsNumeric(Parts(1))) Then Exit Sub
             XAxisScaleMinimum = Parts(0)
             XAxisScaleMaximum = Parts(1)
             ' Fixed mode is switched on only after both limits have been assigned.
@@ -881,6 +898,7 @@ Partial Public Class Super2d3dGraph
         End If
         If S.IndexOf(",") >= 0 Then
             Dim Parts() As String = S.Split(",")
+            If Not (IsNumeric(Parts(0)) AndAlso IsNumeric(Parts(1))) Then Exit Sub
             YAxisScaleMinimum = Parts(0)
             YAxisScaleMaximum = Parts(1)
             YAxisScaleMode = SCALEMODE.SCALEMODE_FIXED
@@ -1043,9 +1061,9 @@ Partial Public Class Super2d3dGraph
     Private Sub ContextMenu_Depth_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim S As String
         If m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH Then
-            S = InputBox("Enter depth for doughnut and pie charts (only 3D)", "Specify depth", Thickness)
+            S = InputBox("Enter depth for doughnut and pie charts (only 3D)", "Specify depth", Depth)
         Else
-            S = InputBox("Introduzca la profundidad para las gráficas tarta y doughnut (sólo 3D)", "Especificar profundidad", Thickness)
+            S = InputBox("Introduzca la profundidad para las gráficas tarta y doughnut (sólo 3D)", "Especificar profundidad", Depth)
         End If
         If IsNumeric(S) Then Depth = S
     End Sub
