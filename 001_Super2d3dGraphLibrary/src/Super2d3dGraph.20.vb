@@ -90,6 +90,7 @@ Partial Public Class Super2d3dGraph
 				sngAngleStart = 90
 
 				While mobjEnum.MoveNext()
+					sngDegrees = 0
 					Try
 						' Colors are only recomputed while i is inside the color array.
 						If i <= UBound(m_arrSeriesColor) Then
@@ -166,9 +167,13 @@ Partial Public Class Super2d3dGraph
 							' Side layers (k > 0) use the second color pair. Only the top face
 							' uses the first.
 							If k > 0 Then
-								_g.FillPath(New LinearGradientBrush(rectTemp2, clrfrom2, clrto2, LinearGradientMode.Vertical), sItemZone)
+								Using br As New LinearGradientBrush(rectTemp2, clrfrom2, clrto2, LinearGradientMode.Vertical)
+									_g.FillPath(br, sItemZone)
+								End Using
 							Else
-								_g.FillPath(New LinearGradientBrush(rectTemp2, clrfrom, clrto, LinearGradientMode.Vertical), sItemZone)
+								Using br As New LinearGradientBrush(rectTemp2, clrfrom, clrto, LinearGradientMode.Vertical)
+									_g.FillPath(br, sItemZone)
+								End Using
 							End If
 
 							' Captions and hot spots come from the top face only. When m_intDepth
@@ -177,9 +182,9 @@ Partial Public Class Super2d3dGraph
 
 								dblCenterX = Math.Cos(sngAngleStart * Math.PI / 180.0F) * (rectTemp.Width / 2)
 
-								dblAngleDistance = Math.Cos((sngAngleStart + sngDegrees) * Math.PI / 180.0F) * (rectTemp.Width / 2)
+								dblAngleDistance = Math.Cos((sngAngleStart - sngDegrees) * Math.PI / 180.0F) * (rectTemp.Width / 2)
 								' Horizontal span between the x projections at sngAngleStart and
-								' sngAngleStart + sngDegrees on the outer ellipse. It is compared
+								' sngAngleStart - sngDegrees on the outer ellipse. It is compared
 								' with the value text width.
 								dblAngleDistance = Math.Abs((Math.Max(dblAngleDistance, dblCenterX) - Math.Min(dblAngleDistance, dblCenterX)))
 								dblAngleMiddle = Math.Cos((sngAngleStart - sngDegrees / 2) * Math.PI / 180.0F)
@@ -197,9 +202,9 @@ Partial Public Class Super2d3dGraph
 									strLegend = "Item " & CStr(i + 1)
 								End If
 
-								' The percentage is taken against the total of the first series,
-								' whichever ring is being drawn.
-								dbl1 = Math.Abs(mobjEnum.Current) / m_dblSeriesRangeSumY(0)
+								' The percentage is taken against the total of the series whose
+								' ring is being drawn.
+								dbl1 = Math.Abs(mobjEnum.Current) / m_dblSeriesRangeSumY(intCount)
 								strLegend = strLegend & " (" & dbl1.ToString("p") & ")"
 
 								iTemp = Nothing
@@ -244,7 +249,8 @@ Partial Public Class Super2d3dGraph
 						i += 1
 
 					Catch ex As Exception
-
+						sngAngleStart -= sngDegrees
+						i += 1
 					End Try
 
 				End While
@@ -361,13 +367,13 @@ Partial Public Class Super2d3dGraph
 							End If
 						End If
 
-						' Position and index advance even for Nothing entries, so bars stay
-						' aligned to their X slot.
-						intCount += 1
-						intX += intBarWidth
 					Catch ex As Exception
 
 					End Try
+					' Position and index advance even for Nothing entries or a failing one, so bars
+					' stay aligned to their X slot.
+					intCount += 1
+					intX += intBarWidth
 				End While
 			Next
 			intCounterZeroHit += 1
@@ -651,11 +657,11 @@ Partial Public Class Super2d3dGraph
 							End If
 						End If
 
-						intCount += 1
-						dblX += dblBarWidth
 					Catch ex As Exception
 
 					End Try
+					intCount += 1
+					dblX += dblBarWidth
 				End While
 			Next
 			' The grid end is drawn once, after the negative pass and before the positive one.
