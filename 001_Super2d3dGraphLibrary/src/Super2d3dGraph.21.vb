@@ -34,7 +34,7 @@ Partial Public Class Super2d3dGraph
         ' m_lngNumX - 1 gaps: width 400, slant 20 and 5 points give (400 - 20) / 4 = 95 px.
         lngNumS = UBound(m_arrSeries)
         ' Espace horizontal entre deux points de chaque série
-        Dim lngwidthX = CLng((r.Width - m_sngSlantX) / (m_lngNumX - 1))
+        Dim lngwidthX = CLng((r.Width - m_sngSlantX) / Math.Max(m_lngNumX - 1, 1))
         ' Dessine le tracé de la grille
         m_DrawGrid3d_Start(r, lngwidthX, False)
         ' Fixe l'alignement du texte
@@ -56,17 +56,17 @@ Partial Public Class Super2d3dGraph
             ' Series 0 gets the full slantY shift and sits nearest the viewer. The loop counts
             ' down, so the back series are drawn first and the front ones overlay them.
             lngY2 = CLng(lngY2 + (((lngNumS - lngCnt1) + 1) * m_sngSlantY / (lngNumS + 1)))
-            ' -1 means no earlier point in this series yet. A point whose computed height is
-            ' exactly -1 is therefore also treated as having no predecessor.
+            ' blnHasPrevious tells whether this series has an earlier drawn point yet. previousY
+            ' starts at -1 for the caption placement of the first point.
             Dim previousY As Long = 0 - 1 ' previously draw Y
+            Dim blnHasPrevious As Boolean = False
             ' Pour tous les points
             intItem = 1
-            ' intItem starts at 1 here. The colour ramp gets intItem - 1, but captions carry the
-            ' 1-based index, while the other drawers pass 0-based indexes.
+            ' intItem starts at 1 here. The colour ramp and captions get intItem - 1, matching
+            ' the 0-based indexes passed by the other drawers.
             enuList = m_arrSeries(CInt(lngCnt1)).GetEnumerator
             While enuList.MoveNext
-                ' A point that throws is skipped silently, and because the advance below is inside
-                ' the Try, x and intItem do not move for it.
+                ' A point that throws is skipped silently, and x and intItem still move past it.
                 Try
                     ' lngY is the height above the axis in pixels. With min -10, range 50, middle
                     ' 10 and 200 px usable: value 15 gives 25/50*200 - 10/50*200 = 100 - 40 = 60.
@@ -76,7 +76,7 @@ Partial Public Class Super2d3dGraph
                         ' Calcule la position Y
                         lngY = CLng((((enuList.Current - m_dblSeriesMinY) / m_dblSeriesRangeY) * (r.Height - m_sngSlantY)) - (m_dblSeriesMiddleY / m_dblSeriesRangeY * (r.Height - m_sngSlantY)))
                         ' Dessine le point
-                        If previousY <> 0 - 1 Then
+                        If blnHasPrevious Then
                             ' Remplit le rectangle
                             recF = New RectangleF(lngX2 - lngwidthX, lngY2 - previousY, lngwidthX, previousY - lngY)
                             ' recF spans from the previous point's x to this point's x. Its top is
@@ -109,10 +109,11 @@ Partial Public Class Super2d3dGraph
                                 v_y2 = r.Bottom - 25
                             End If
                             ' Gestionnaire d'affichage des valeurs
-                            m_vcc.AddCaption(New ValueCaption(lngCnt1, intItem, recF.Right, v_y2, enuList.Current, recF.Right, v_y))
+                            m_vcc.AddCaption(New ValueCaption(lngCnt1, intItem - 1, recF.Right, v_y2, enuList.Current, recF.Right, v_y))
                         End If
                         '
                         previousY = lngY
+                        blnHasPrevious = True
                     End If
                     ' x and the item index advance for Nothing entries too, so each value keeps
                     ' its slot. previousY is kept, so the next segment starts one slot back at the
@@ -121,6 +122,8 @@ Partial Public Class Super2d3dGraph
                     ' Item suivant
                     intItem += 1
                 Catch ex As Exception
+                    lngX2 = lngX2 + lngwidthX
+                    intItem += 1
                 End Try
             End While
         Next
@@ -195,6 +198,8 @@ Partial Public Class Super2d3dGraph
                         intItem += 1
                         sngY = sngY + CSng(lngwidthX)
                     Catch ex As Exception
+                        intItem += 1
+                        sngY = CSng(sngY + lngwidthX)
                     End Try
                 End While
             Next
@@ -219,6 +224,7 @@ Partial Public Class Super2d3dGraph
                             objBrush = New LinearGradientBrush(objRectangle, objColor3, objColor1, LinearGradientMode.Horizontal)
                             objBrush.SetSigmaBellShape(CSng(0.5))
                             _g.FillRectangle(objBrush, objRectangle)          'Mode 2002
+                            objBrush.Dispose()
                         Else
                             ' Rectangle Plein
                             If lngX = 0 Then lngX = CLng(1)
@@ -226,9 +232,12 @@ Partial Public Class Super2d3dGraph
                             objBrush = New LinearGradientBrush(objRectangle, objColor3, objColor1, LinearGradientMode.Horizontal)
                             objBrush.SetSigmaBellShape(CSng(0.5))
                             _g.FillRectangle(objBrush, objRectangle)          'Mode 2002
+                            objBrush.Dispose()
                         End If
                         ' Ajoute un lisséré noir
-                        _g.DrawRectangle(New Pen(Color.Black, 1), objRectangle)
+                        Using objPen As New Pen(Color.Black, 1)
+                            _g.DrawRectangle(objPen, objRectangle)
+                        End Using
                         ' Affiche la valeur des points
                         If m_blnShowValues Or m_blnHotSpots Then
                             ' Sauvegarde le rectangle zone pour les réactions souris
@@ -249,6 +258,8 @@ Partial Public Class Super2d3dGraph
                     intItem += 1
                     sngY = CSng(sngY + lngwidthX)
                 Catch ex As Exception
+                    intItem += 1
+                    sngY = CSng(sngY + lngwidthX)
                 End Try
             End While
         Next
@@ -323,6 +334,8 @@ Partial Public Class Super2d3dGraph
                     intItem = intItem + 1
                     sngY = sngY + lngwidthX
                 Catch ex As Exception
+                    intItem += 1
+                    sngY = sngY + lngwidthX
                 End Try
             End While
         Next
@@ -412,9 +425,9 @@ Partial Public Class Super2d3dGraph
                         '
                         lngX = CLng(CDbl(lngX) + lngwidthX)
                     Catch ex As Exception
+                        lngX = CLng(CDbl(lngX) + lngwidthX)
                     End Try
-                    ' The item index advances even when the point threw. x only advances when it
-                    ' did not.
+                    ' The item index and x advance even when the point threw.
                     intItem = intItem + 1
                 End While
             Next
@@ -485,6 +498,8 @@ Partial Public Class Super2d3dGraph
                         intItem += 1
                         sngY = sngY + lngwidthX
                     Catch ex As Exception
+                        intItem += 1
+                        sngY = sngY + lngwidthX
                     End Try
                 End While
             Next
@@ -511,6 +526,7 @@ Partial Public Class Super2d3dGraph
                             objBrush.SetSigmaBellShape(CSng(0.5))
                             g1 = New RoundedRectangle(_g, objRectangle, 0.7)
                             g1.Render(Color.Black, objBrush)
+                            objBrush.Dispose()
                         Else
                             ' Rectangle Plein
                             If lngX = 0 Then lngX = CLng(1)
@@ -519,6 +535,7 @@ Partial Public Class Super2d3dGraph
                             objBrush.SetSigmaBellShape(CSng(0.5))
                             g1 = New RoundedRectangle(_g, objRectangle, 0.7)
                             g1.Render(Color.Black, objBrush)
+                            objBrush.Dispose()
                         End If
                         ' Affiche la valeur des points
                         If m_blnShowValues Or m_blnHotSpots Then
@@ -538,6 +555,8 @@ Partial Public Class Super2d3dGraph
                     intItem += 1
                     sngY = sngY + lngwidthX
                 Catch ex As Exception
+                    intItem += 1
+                    sngY = sngY + lngwidthX
                 End Try
             End While
         Next
