@@ -35,9 +35,9 @@ Partial Public Class Super2d3dGraph
             ' Point style uses the same step but starts 15 px in from the left edge.
             dblX2 = r.Left + 15
         End If
-        ' -1 marks that no point has been placed yet, so the first valid value starts the line
+        ' Long.MinValue marks that no point has been placed yet, so the first valid value starts the line
         ' without drawing a segment.
-        dblx1lastValue = -1
+        dblx1lastValue = Long.MinValue
         dblx1 = dblX2 - sngX2interval
         For indexNumValue = 0 To UBound(m_arrCalculation)
             Try
@@ -46,7 +46,7 @@ Partial Public Class Super2d3dGraph
                     ' out to r.Bottom - (value - min) / range * height. For example, with bottom
                     ' 300, height 200, min 0 and range 100, a value of 50 is drawn at row 200.
                     dblY2 = CLng((m_arrCalculation(indexNumValue) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Height - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Height)
-                    If dblx1lastValue <> -1 Then _g.DrawLine(m_CalculationLineStyle, CSng(dblx1), CSng(dblY1 - dblx1lastValue), CSng(dblX2), CSng(dblY1 - dblY2))
+                    If dblx1lastValue <> Long.MinValue Then _g.DrawLine(m_CalculationLineStyle, CSng(dblx1), CSng(dblY1 - dblx1lastValue), CSng(dblX2), CSng(dblY1 - dblY2))
                     dblx1lastValue = dblY2
                     dblx1 = dblX2
                 End If
@@ -75,23 +75,32 @@ Partial Public Class Super2d3dGraph
                 gp.CloseFigure()
                 ' An alpha of 64 keeps the floor translucent so the data behind it stays visible.
                 ' The faces are filled in order: top, front, then right side.
-                _g.FillPath(New SolidBrush(Color.FromArgb(64, 148, 232, 255)), gp)
-                _g.DrawLine(New Pen(Color.Black, 1), CSng(r.Right - m_sngSlantX), CSng(sngY + m_sngSlantY), CSng(r.Left), CSng(sngY + m_sngSlantY))
+                Using br As New SolidBrush(Color.FromArgb(64, 148, 232, 255))
+                    _g.FillPath(br, gp)
+                End Using
+                Using pn As New Pen(Color.Black, 1)
+                    _g.DrawLine(pn, CSng(r.Right - m_sngSlantX), CSng(sngY + m_sngSlantY), CSng(r.Left), CSng(sngY + m_sngSlantY))
+                End Using
                 gp.Reset()
                 gp.StartFigure()
                 gp.AddLine(CSng(r.Left), sngY + m_sngSlantY, CSng(r.Right - m_sngSlantX), CSng(sngY + m_sngSlantY))
                 gp.AddLine(CSng(r.Right - m_sngSlantX), CSng(sngY + m_sngSlantY), CSng(r.Right - m_sngSlantX), CSng(r.Bottom))
                 gp.AddLine(CSng(r.Right - m_sngSlantX), CSng(r.Bottom), CSng(r.Left), CSng(r.Bottom))
                 gp.CloseFigure()
-                _g.FillPath(New LinearGradientBrush(gp.GetBounds(), Color.FromArgb(64, 148, 232, 255), Color.FromArgb(64, 128, 192, 255), LinearGradientMode.Vertical), gp)
+                Using lgb As New LinearGradientBrush(gp.GetBounds(), Color.FromArgb(64, 148, 232, 255), Color.FromArgb(64, 128, 192, 255), LinearGradientMode.Vertical)
+                    _g.FillPath(lgb, gp)
+                End Using
                 gp.Reset()
                 gp.StartFigure()
                 gp.AddLine(CSng(r.Right - m_sngSlantX), sngY + m_sngSlantY, CSng(r.Right), CSng(sngY))
                 gp.AddLine(CSng(r.Right), CSng(sngY), CSng(r.Right), CSng(r.Bottom - m_sngSlantY))
                 gp.AddLine(CSng(r.Right), CSng(r.Bottom - m_sngSlantY), CSng(r.Right - m_sngSlantX), CSng(r.Bottom))
                 gp.CloseFigure()
-                _g.FillPath(New SolidBrush(Color.FromArgb(64, 88, 152, 255)), gp)
+                Using br As New SolidBrush(Color.FromArgb(64, 88, 152, 255))
+                    _g.FillPath(br, gp)
+                End Using
                 _g.DrawPath(m_penBlack, gp)
+                gp.Dispose()
             End If
         Catch ex As Exception
         End Try
@@ -107,7 +116,7 @@ Partial Public Class Super2d3dGraph
 
     Private Sub m_DrawGridXYZ_Box(ByVal r As Rectangle, ByVal blnDraw As Boolean)
         ' Three faces are drawn: the one at y = r.Height, the one at x = 0 and the one at z = 0.
-        If m_WallsStyle = STYLEWALLS.STYLEWALLS_BOXED Then
+        If m_WallsStyle = STYLEWALLS.STYLEWALLS_BOXED Or m_WallsStyle = STYLEWALLS.STYLEWALLS_VISIBLE Then
             gp = New GraphicsPath
             gp.StartFigure()
             Dim v1 As PointF = m_transformToXY(CType(r, RectangleF), 0, r.Height, r.Width)
@@ -120,7 +129,9 @@ Partial Public Class Super2d3dGraph
             gp.CloseFigure()
             If blnDraw Then
                 If m_WallsStyle = STYLEWALLS.STYLEWALLS_VISIBLE Then
-                    _g.FillPath(New SolidBrush(Color.FromArgb(64, 148, 232, 255)), gp)
+                    Using br As New SolidBrush(Color.FromArgb(64, 148, 232, 255))
+                        _g.FillPath(br, gp)
+                    End Using
                 End If
                 _g.DrawPath(m_GridLineStyle, gp)
             End If
@@ -136,7 +147,9 @@ Partial Public Class Super2d3dGraph
             gp.CloseFigure()
             If blnDraw Then
                 If m_WallsStyle = STYLEWALLS.STYLEWALLS_VISIBLE Then
-                    _g.FillPath(New SolidBrush(Color.FromArgb(64, 88, 152, 255)), gp)
+                    Using br As New SolidBrush(Color.FromArgb(64, 88, 152, 255))
+                        _g.FillPath(br, gp)
+                    End Using
                 End If
                 _g.DrawPath(m_GridLineStyle, gp)
             End If
@@ -152,7 +165,9 @@ Partial Public Class Super2d3dGraph
             gp.CloseFigure()
             If blnDraw Then
                 If m_WallsStyle = STYLEWALLS.STYLEWALLS_VISIBLE Then
-                    _g.FillPath(New SolidBrush(Color.FromArgb(64, 88, 152, 255)), gp)
+                    Using br As New SolidBrush(Color.FromArgb(64, 88, 152, 255))
+                        _g.FillPath(br, gp)
+                    End Using
                 End If
                 _g.DrawPath(m_GridLineStyle, gp)
             End If
@@ -302,6 +317,7 @@ Partial Public Class Super2d3dGraph
         sfHorizontal.LineAlignment = StringAlignment.Near
         If m_YAxisScaleMode = SCALEMODE.SCALEMODE_CUSTOM_INTERVALS Then
             If m_YAxisValues Is Nothing Then
+                sfHorizontal.Dispose()
                 Exit Sub
             Else
                 indexLabels = UBound(m_YAxisValues)
@@ -312,6 +328,7 @@ Partial Public Class Super2d3dGraph
         End If
         Dim indexDividers As Integer
         Dim value As Double
+        Dim brLabel As SolidBrush = New SolidBrush(m_YAxisColor)
         For indexDividers = 0 To indexLabels
             If m_YAxisScaleMode = SCALEMODE.SCALEMODE_CUSTOM_INTERVALS Then
                 value = m_YAxisStart + m_YAxisDirection * (m_YAxisValues(indexDividers) - m_dblSeriesMinY) * r.Height / m_dblSeriesRangeY
@@ -335,12 +352,12 @@ Partial Public Class Super2d3dGraph
                 If blnAcum Then
                     ' Accumulated mode labels the accumulated range instead. For example, a range
                     ' of 100 from 0 over 10 dividers gives 0, 10, and so on up to 100.
-                    _g.DrawString(((indexDividers * m_dblSeriesRangeYAcum) / indexLabels + m_dblSeriesMinYAcum).ToString(m_YAxisNumericFormat), m_YAxisValuesFont, New SolidBrush(m_YAxisColor), labelRect, sfHorizontal)
+                    _g.DrawString(((indexDividers * m_dblSeriesRangeYAcum) / indexLabels + m_dblSeriesMinYAcum).ToString(m_YAxisNumericFormat), m_YAxisValuesFont, brLabel, labelRect, sfHorizontal)
                 Else
                     If m_YAxisScaleMode = SCALEMODE.SCALEMODE_CUSTOM_INTERVALS Then
-                        _g.DrawString(m_YAxisValues(indexDividers).ToString(m_YAxisNumericFormat), m_YAxisValuesFont, New SolidBrush(m_YAxisColor), labelRect, sfHorizontal)
+                        _g.DrawString(m_YAxisValues(indexDividers).ToString(m_YAxisNumericFormat), m_YAxisValuesFont, brLabel, labelRect, sfHorizontal)
                     Else
-                        _g.DrawString(((indexDividers * m_dblSeriesRangeY) / indexLabels + m_dblSeriesMinY).ToString(m_YAxisNumericFormat), m_YAxisValuesFont, New SolidBrush(m_YAxisColor), labelRect, sfHorizontal)
+                        _g.DrawString(((indexDividers * m_dblSeriesRangeY) / indexLabels + m_dblSeriesMinY).ToString(m_YAxisNumericFormat), m_YAxisValuesFont, brLabel, labelRect, sfHorizontal)
                     End If
                 End If
             End If
@@ -348,6 +365,8 @@ Partial Public Class Super2d3dGraph
             ' any transform set on _g before the call.
             _g.ResetTransform()
         Next
+        brLabel.Dispose()
+        sfHorizontal.Dispose()
     End Sub
 
     Private Sub m_DrawGridXYZ_ZAxis(ByVal blnDraw As Boolean, ByVal r As Rectangle)
@@ -360,9 +379,9 @@ Partial Public Class Super2d3dGraph
             End If
         Else
             indexLabels = CInt(m_lngNumDividersZ)
+            ' The fallback to 10 applies only to regular dividers.
+            If indexLabels = 0 Then indexLabels = 10
         End If
-        ' The fallback to 10 applies in every scale mode here, not only for regular dividers.
-        If indexLabels = 0 Then indexLabels = 10
         Dim indexDividers As Integer
         Dim p1, p2, p3 As PointF
         Dim value As Double
@@ -412,8 +431,8 @@ Partial Public Class Super2d3dGraph
             End If
         Else
             indexLabels = CInt(m_lngNumDividersZ)
+            If indexLabels = 0 Then indexLabels = 10
         End If
-        If indexLabels = 0 Then indexLabels = 10
         Dim indexDividers As Integer
         For indexDividers = 0 To indexLabels
             If m_ZAxisScaleMode = SCALEMODE.SCALEMODE_CUSTOM_INTERVALS Then
@@ -472,10 +491,13 @@ Partial Public Class Super2d3dGraph
                     p1 = CType((m_GetScreenPositionByZValue(value2)), PointF)
                 End If
                 _g.TranslateTransform(p1.X, p1.Y, MatrixOrder.Append)
-                _g.DrawString(value2.ToString(m_ZAxisNumericFormat), m_ZAxisValuesFont, New SolidBrush(m_ZAxisColor), labelRect, sfHorizontal)
+                Using brLabel As New SolidBrush(m_ZAxisColor)
+                    _g.DrawString(value2.ToString(m_ZAxisNumericFormat), m_ZAxisValuesFont, brLabel, labelRect, sfHorizontal)
+                End Using
             End If
             _g.ResetTransform()
         Next
+        sfHorizontal.Dispose()
     End Sub
 
     ''' <summary>
@@ -499,9 +521,9 @@ Partial Public Class Super2d3dGraph
         For indexDividers = 0 To indexLabels
             If m_XAxisScaleMode = SCALEMODE.SCALEMODE_CUSTOM_INTERVALS Then
                 If m_XAxisValues Is Nothing Then
-                    ' Without explicit values, each divider takes the X of the first point of the
-                    ' matching series.
-                    value = m_XAxisStart + m_XAxisDirection * (m_arrSeries(indexDividers)(0)(0) - m_dblSeriesMinX) * r.Width / m_dblSeriesRangeX
+                    ' Without explicit values, each divider takes the X of the matching point of
+                    ' series 0.
+                    value = m_XAxisStart + m_XAxisDirection * (m_arrSeries(0)(indexDividers)(0) - m_dblSeriesMinX) * r.Width / m_dblSeriesRangeX
                 Else
                     value = m_XAxisStart + m_XAxisDirection * (m_XAxisValues(indexDividers) - m_dblSeriesMinX) * r.Width / m_dblSeriesRangeX
                 End If
