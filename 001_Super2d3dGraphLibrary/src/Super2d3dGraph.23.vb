@@ -52,7 +52,7 @@ Partial Public Class Super2d3dGraph
         For intIndex = 0 To intMax
             If m_XAxisScaleMode = SCALEMODE.SCALEMODE_CUSTOM_INTERVALS Then
                 If m_XAxisValues Is Nothing Then
-                    dblPos = m_XAxisStart + m_XAxisDirection * (m_arrSeries(intIndex)(0)(0) - m_dblSeriesMinX) * r.Width / m_dblSeriesRangeX
+                    dblPos = m_XAxisStart + m_XAxisDirection * (m_arrSeries(0)(intIndex)(0) - m_dblSeriesMinX) * r.Width / m_dblSeriesRangeX
                 Else
                     dblPos = m_XAxisStart + m_XAxisDirection * (m_XAxisValues(intIndex) - m_dblSeriesMinX) * r.Width / m_dblSeriesRangeX
                 End If
@@ -88,7 +88,7 @@ Partial Public Class Super2d3dGraph
                     dblValue = intIndex * m_dblSeriesRangeXAcum / intMax + m_dblSeriesMinXAcum
                 ElseIf m_XAxisScaleMode = SCALEMODE.SCALEMODE_CUSTOM_INTERVALS Then
                     If m_XAxisValues Is Nothing Then
-                        dblValue = Val(m_arrSeries(0)(intMax - intIndex)(0))
+                        dblValue = Val(m_arrSeries(0)(intIndex)(0))
                     Else
                         dblValue = m_XAxisValues(intIndex)
                     End If
@@ -105,7 +105,9 @@ Partial Public Class Super2d3dGraph
                 ' origin and then moved to the anchor. In the other order the rotation would swing
                 ' the label around the screen origin.
                 _g.TranslateTransform(ptStart.X, ptStart.Y, MatrixOrder.Append)
-                _g.DrawString(dblValue.ToString(m_XAxisNumericFormat), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rectLabel, sf)
+                Using brLabel As New SolidBrush(m_XAxisColor)
+                    _g.DrawString(dblValue.ToString(m_XAxisNumericFormat), m_XAxisValuesFont, brLabel, rectLabel, sf)
+                End Using
             End If
             ' Runs on every iteration, drawn or not, so the next label starts from an identity
             ' transform.
@@ -276,7 +278,7 @@ Partial Public Class Super2d3dGraph
                 If blnDraw Then
                     _g.DrawString(m_YAxisTitle, m_YAxisTitleFont, New SolidBrush(m_YAxisColor), rectTitle, sf)
                 Else
-                    m_checkBoundaries(pt1.X - intYTitleHeight - m_sngYAxisWidth - m_sngYAxisWidth, pt1.Y)
+                    m_checkBoundaries(pt1.X - intYTitleHeight - m_sngYAxisWidth, pt1.Y)
                     m_checkBoundaries(pt1.X, pt1.Y - intYTitleHeight - m_sngYAxisWidth)
                     m_checkBoundaries(pt1.X, pt2.Y + intYTitleHeight + m_sngYAxisWidth)
                 End If
