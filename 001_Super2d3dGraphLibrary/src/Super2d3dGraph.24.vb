@@ -152,7 +152,9 @@ Partial Public Class Super2d3dGraph
         For i = 1 To count_triangles
             With sortTriangle(i)
                 If (Not Me.m_SurfaceWireOnly) Then
-                    Me._g.FillPolygon(New SolidBrush(.color), .p0, .p1, .p2)
+                    Using br As New SolidBrush(.color)
+                        Me._g.FillPolygon(br, .p0, .p1, .p2)
+                    End Using
                 End If
                 Me._g.drawpolygon(Me.m_arrSeriesLineStyle(0), .p0, .p1, .p2)
                 ' Captions are registered only when values or hot spots are enabled. They are
@@ -294,8 +296,8 @@ Partial Public Class Super2d3dGraph
             reg = New Rectangle(y, i, w1, ls)
             Me._g.DrawRectangle(Me.m_penBlack, reg)
             ' Header labels stop at whichever runs out first, the legend items or the visible
-            ' columns. Labels are taken from index 0 onward.
-            For n = 0 To Math.Min(UBound(Me.m_arrItemsLegend), lngItemsCount - 1)
+            ' columns. Labels are taken from the start index onward.
+            For n = Me.m_DataTableStartIndex_CurrentValue To Math.Min(UBound(Me.m_arrItemsLegend), Me.m_DataTableLastIndex_CurrentValue)
                 If (Me.m_blnIsPie) Then
                     reg = New Rectangle((x + 5), (i + 5), (ls - 10), (ls - 10))
                     ' A swatch is filled only when n is within m_arrSeriesColor. Otherwise
@@ -379,6 +381,7 @@ Partial Public Class Super2d3dGraph
                                 Dim fvmax As New Font(Me.m_DataTableFont, FontStyle.Bold)
 
                                 Me._g.drawstring(strVal, fvmax, New SolidBrush(Color.Blue), rf, sfval)
+                                fvmax.Dispose()
                                 Me._g.DrawRectangle(New Pen(Color.Black, 2.0!), regvc)
 
                             ElseIf v <= g.SeriesMinY And g.MarkLowest Then
@@ -387,6 +390,7 @@ Partial Public Class Super2d3dGraph
                                 Dim fvmax As New Font(Me.m_DataTableFont, FontStyle.Bold)
 
                                 Me._g.drawstring(strVal, fvmax, New SolidBrush(Color.Yellow), rf, sfval)
+                                fvmax.Dispose()
                                 Me._g.DrawRectangle(New Pen(Color.Black, 2.0!), regvc)
                             Else
                                 Me._g.DrawString(strVal, Me.m_DataTableFont, New SolidBrush(Me.m_DataTableColor), rf, sfval)
@@ -550,7 +554,7 @@ Partial Public Class Super2d3dGraph
                 Me._g.DrawRectangle(Me.m_penBlack, rect)
                 rf = New RectangleF(rect.Left + 5, i, r.Width, ls)
                 Me._g.DrawString(Me.m_arrItemsLegend(j - 1), Me.m_DataTableFont, New SolidBrush(Me.m_DataTableColor), rf, sf)
-                x = y + maxw + ls
+                x = y + 15 + maxw + ls
                 rf = New RectangleF(x, i, w2, ls)
                 ' Item j - 1 of series 0 must hold (start, end, completion), and there must be
                 ' at least one item per legend entry. Start and end are shown as short dates.
