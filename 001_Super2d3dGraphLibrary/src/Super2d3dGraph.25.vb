@@ -53,8 +53,12 @@ Partial Public Class Super2d3dGraph
             pbr.InterpolationColors = cb
             pbr.WrapMode = WrapMode.Clamp
             _g.FillBlurredPath(pbr, gp)
+            pbr.Dispose()
+            gp.Dispose()
         Else
-            _g.FillRectangle(New LinearGradientBrush(r2, c1, c2, LinearGradientMode.Vertical), r2)
+            Using lgb As New LinearGradientBrush(r2, c1, c2, LinearGradientMode.Vertical)
+                _g.FillRectangle(lgb, r2)
+            End Using
         End If
     End Sub
 
@@ -171,6 +175,7 @@ Partial Public Class Super2d3dGraph
                 _g.ResetTransform()
             Next i
         End If
+        tickPen.Dispose()
         ' The Y-axis labels may have set Far alignment, so this returns to Center before the
         ' X-axis labels.
         legendFrm.Alignment = StringAlignment.Center
@@ -281,10 +286,10 @@ Partial Public Class Super2d3dGraph
                             End If
 
                         End If
-                        xCounter += 1
-                        y0 = y0 + hxsection
                     Catch ex As Exception
                     End Try
+                    xCounter += 1
+                    y0 = y0 + hxsection
                 Next
             Next
         End If ' Me.m_blnShadow
@@ -302,13 +307,17 @@ Partial Public Class Super2d3dGraph
                             rFill = New Rectangle(CInt(vleft + v0), CInt(y0), CInt(-v0), CInt(dxitem))
                             ' The gradient colors are swapped against the positive case so the
                             ' ramp mirrors the direction of growth.
-                            _g.FillRectangle(New LinearGradientBrush(rFill, cLeft, cRight, LinearGradientMode.Horizontal), rFill)
+                            Using lgb As New LinearGradientBrush(rFill, cLeft, cRight, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(lgb, rFill)
+                            End Using
                         Else
                             If v0 = 0 Then v0 = 1.0#
                             ' así, las barras de 0 de alto no desaparecen !!
                             ' si es mayor que cero, la serie empieza en la izquierda y crece hacia la derecha
                             rFill = New Rectangle(CInt(vleft), CInt(y0), CInt(v0), CInt(dxitem))
-                            _g.FillRectangle(New LinearGradientBrush(rFill, cRight, cLeft, LinearGradientMode.Horizontal), rFill)
+                            Using lgb As New LinearGradientBrush(rFill, cRight, cLeft, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(lgb, rFill)
+                            End Using
                         End If
                         ' One border pen per series is required, indexed like m_arrSeries.
                         _g.DrawRectangle(Me.m_arrSeriesBorderStyle(kdx), rFill)
@@ -322,7 +331,7 @@ Partial Public Class Super2d3dGraph
                                     rFill.Left - 10, _
                                     rFill.Top + rFill.Height / 2, _
                                     vgraph, _
-                                    rFill.Left - v0, rFill.Top + rFill.Height / 2)
+                                    rFill.Left, rFill.Top + rFill.Height / 2)
                             Else
                                 caption = New ValueCaption(kdx, xCounter, _
                                     rFill.Right + 25, _
@@ -335,10 +344,10 @@ Partial Public Class Super2d3dGraph
                         End If
 
                     End If
-                    xCounter += 1
-                    y0 = y0 + hxsection
                 Catch ex As Exception
                 End Try
+                xCounter += 1
+                y0 = y0 + hxsection
             Next
         Next
     End Sub
