@@ -83,7 +83,9 @@ Partial Public Class Super2d3dGraph
                     End If
 
                     If (m_WallsBackStyle = STYLEWALLBACKGROUND.STYLEWALLBACKGROUND_BANDS) Then 'Simple band mode, use single color
-                        _g.FillRectangle(New SolidBrush(cbarra1), Rectangle.FromLTRB(y2, r.Top, r.Left + (j + 1) * r.Width / m_lngNumDividersY, r.Bottom))
+                        Using br As New SolidBrush(cbarra1)
+                            _g.FillRectangle(br, Rectangle.FromLTRB(y2, r.Top, r.Left + (j + 1) * r.Width / m_lngNumDividersY, r.Bottom))
+                        End Using
                     Else 'Each band is on each band, use cross color effect
                         ' Checkerboard mode starts each column with the colour chosen by j's
                         ' parity, then flips it after each band from (i + j) parity. Bands are
@@ -91,7 +93,9 @@ Partial Public Class Super2d3dGraph
                         For i = 0 To (m_lngNumX - 1)
 
                             dblVal = r.Top + i * h - h * 0.125
-                            _g.FillRectangle(New SolidBrush(cbarra1), Rectangle.FromLTRB(y2, dblVal, r.Left + (j + 1) * r.Width / m_lngNumDividersY, r.Top + (i + 1) * h - h * 0.125))
+                            Using br As New SolidBrush(cbarra1)
+                                _g.FillRectangle(br, Rectangle.FromLTRB(y2, dblVal, r.Left + (j + 1) * r.Width / m_lngNumDividersY, r.Top + (i + 1) * h - h * 0.125))
+                            End Using
                             If (i + j) Mod 2 = 0 Then
                                 cbarra1 = m_WallsBackColorSecondary
                             Else
@@ -127,13 +131,17 @@ Partial Public Class Super2d3dGraph
                 Else
                     rf = New RectangleF(y2 - (r.Width / m_lngNumDividersY) / 2, r.Bottom + 10, (r.Width / m_lngNumDividersY), 20)
                 End If
-                _g.DrawString(dblValorX.ToString(m_YAxisNumericFormat), m_YAxisValuesFont, New SolidBrush(m_YAxisColor), rf, sf)
+                Using br As New SolidBrush(m_YAxisColor)
+                    _g.DrawString(dblValorX.ToString(m_YAxisNumericFormat), m_YAxisValuesFont, br, rf, sf)
+                End Using
 
                 ' Translate and rotate accumulate on _g. Without this reset every later label and
                 ' bar would inherit the rotation.
                 _g.ResetTransform() 'To avoid problems if RotateTransform... 
             Next
         End If
+
+        penTicks.Dispose()
 
         'X Axis...
         sf.Alignment = StringAlignment.Center
@@ -167,7 +175,9 @@ Partial Public Class Super2d3dGraph
 
                     rf = New RectangleF(r.Left - ladoS - 10, r.Top + i * h + h / 2 - ladoP / 2, ladoS, ladoP)
 
-                    _g.DrawString(m_arrItemsLegend(i), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rf, sf)
+                    Using br As New SolidBrush(m_XAxisColor)
+                        _g.DrawString(m_arrItemsLegend(i), m_XAxisValuesFont, br, rf, sf)
+                    End Using
                 Next
 
             ElseIf m_blnXAxisLabelsRotated Then
@@ -192,7 +202,9 @@ Partial Public Class Super2d3dGraph
                     _g.TranslateTransform(rf.Left, rf.Top, MatrixOrder.Append)
                     rf = New RectangleF(0, 0, rf.Width, rf.Height)
 
-                    _g.DrawString(m_arrItemsLegend(i), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rf, sf)
+                    Using br As New SolidBrush(m_XAxisColor)
+                        _g.DrawString(m_arrItemsLegend(i), m_XAxisValuesFont, br, rf, sf)
+                    End Using
                     _g.ResetTransform()
                 Next
             Else
@@ -205,7 +217,9 @@ Partial Public Class Super2d3dGraph
                     _g.RotateTransform(90)
                     _g.TranslateTransform(rf.Left, rf.Top, MatrixOrder.Append)
                     rf = New RectangleF(0, 0, rf.Width, rf.Height)
-                    _g.DrawString(m_arrItemsLegend(i), m_XAxisValuesFont, New SolidBrush(m_XAxisColor), rf, sf)
+                    Using br As New SolidBrush(m_XAxisColor)
+                        _g.DrawString(m_arrItemsLegend(i), m_XAxisValuesFont, br, rf, sf)
+                    End Using
                     _g.ResetTransform()
                 Next
             End If
@@ -247,7 +261,7 @@ Partial Public Class Super2d3dGraph
                             ' a value of 30 with a max of 60 in a 400 px area gives 100 px.
                             If ladoS < 0 Then 'push to the left...
                                 rectangulo = New Rectangle(x2 + ladoS, dblVal, -ladoS, dblValor)
-                                m_DrawRectShadow(rectangulo, cbarra1, cbarra2)
+                                m_DrawRectShadow(rectangulo, cbarra1a, cbarra2a)
                             Else
                                 ' A zero value still gets a 1 px bar, so it stays visible and
                                 ' keeps a hit zone.
@@ -266,6 +280,8 @@ Partial Public Class Super2d3dGraph
                         idx += 1
                         dblVal += h
                     Catch ex As Exception
+                        idx += 1
+                        dblVal += h
                     End Try
                 End While
             Next
@@ -293,12 +309,16 @@ Partial Public Class Super2d3dGraph
 
                         If ladoS < 0 Then 'push to the left...
                             rectangulo = New Rectangle(x2 + ladoS, dblVal, -ladoS, dblValor)
-                            _g.FillRectangle(New LinearGradientBrush(rectangulo, cbarra1, cbarra2, LinearGradientMode.Horizontal), rectangulo)
+                            Using lgb As New LinearGradientBrush(rectangulo, cbarra1, cbarra2, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(lgb, rectangulo)
+                            End Using
                         Else
                             If ladoS = 0 Then ladoS = 1
 
                             rectangulo = New Rectangle(x2, dblVal, ladoS, dblValor)
-                            _g.FillRectangle(New LinearGradientBrush(rectangulo, cbarra1, cbarra2, LinearGradientMode.Horizontal), rectangulo)
+                            Using lgb As New LinearGradientBrush(rectangulo, cbarra1, cbarra2, LinearGradientMode.Horizontal)
+                                _g.FillRectangle(lgb, rectangulo)
+                            End Using
                         End If
 
                         ' The border pen is chosen per series, so m_arrSeriesBorderStyle needs at
@@ -326,9 +346,12 @@ Partial Public Class Super2d3dGraph
                     idx += 1
                     dblVal += h
                 Catch ex As Exception
+                    idx += 1
+                    dblVal += h
                 End Try
             End While
         Next
+        sf.Dispose()
     End Sub
 
     ''' <summary>
@@ -519,6 +542,7 @@ Partial Public Class Super2d3dGraph
             ' Exit For must follow Remove at once. Continuing to enumerate a modified ArrayList
             ' throws. Only the first match is removed.
             For Each vc As ValueCaption In m_ItemsSelected
+                If vc Is Nothing Then Continue For
                 If vc.seriesIndex = seriesIndex And vc.itemIndex = itemIndex Then
                     m_ItemsSelected.Remove(vc)
                     If m_SelectionAutoHighlight = False Then
@@ -587,7 +611,7 @@ Partial Public Class Super2d3dGraph
                     Dim h As Integer
                     For h = 0 To m_ItemsSelected.Count - 1
                         Dim vc As ValueCaption = m_ItemsSelected(h)
-                        Me.ItemColorRemove(vc.seriesIndex, vc.itemIndex)
+                        If vc IsNot Nothing Then Me.ItemColorRemove(vc.seriesIndex, vc.itemIndex)
                     Next
                 End If
 
