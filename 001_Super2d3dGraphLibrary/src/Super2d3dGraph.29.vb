@@ -101,7 +101,7 @@ Partial Public Class Super2d3dGraph
                                         ' Each gauge rises from its own scale minimum.
                                         m_arrSeries(j)(k) = GaugesScaleMinimum(j) + (i * (arrNewSeries(j)(k) - GaugesScaleMinimum(j))) / 100
                                     Case STYLE2D3D.STYLE2D_XY_DATETIME, STYLE2D3D.STYLE2D_XY_LINE_DATETIME
-                                        m_arrSeries(j)(k) = New Double() {CDbl(arrNewSeries(j)(k)(0)), CDbl(arrNewSeries(j)(k)(1))}
+                                        m_arrSeries(j)(k) = New Object() {arrNewSeries(j)(k)(0), arrNewSeries(j)(k)(1)}
                                         ' The dates stay put. Only the Y value grows from the
                                         ' middle.
                                         m_arrSeries(j)(k)(1) = m_dblSeriesMiddleY + (i * (arrNewSeries(j)(k)(1) - m_dblSeriesMiddleY)) / 100
@@ -248,6 +248,10 @@ Partial Public Class Super2d3dGraph
         ' Cleared before the final redraw, so that redraw is a normal one and not an animation
         ' frame.
         m_blnAnimating = False
+        If m_lngStyle = STYLE2D3D.STYLE2D_BAR Or m_lngStyle = STYLE2D3D.STYLE2D_POINT Or m_lngStyle = STYLE2D3D.STYLE2D_PICTURES Or m_lngStyle = STYLE2D3D.STYLE2D_PYRAMID Or m_lngStyle = STYLE2D3D.STYLE2D_CYLINDER Or m_lngStyle = STYLE2D3D.STYLE2D_ROUNDED_BAR Or m_lngStyle = STYLE2D3D.STYLE2D_HORIZONTAL_BAR Then
+            m_DoCalcAdditional()
+        End If
+        m_blnComputedDoublesValid = False
         m_RefreshGraph(True)
     End Sub
 #End Region
