@@ -208,7 +208,7 @@ Partial Public Class Super2d3dGraph
                 If g.TextRenderingHint <> TextRenderingHint.AntiAlias Then
                     g.TextRenderingHint = TextRenderingHint.AntiAlias
                 End If
-                If g.InterpolationMode <> InterpolationMode.Bilinear Then
+                If g.InterpolationMode <> InterpolationMode.HighQualityBilinear Then
                     g.InterpolationMode = InterpolationMode.HighQualityBilinear
                 End If
 
