@@ -134,8 +134,8 @@ Partial Public Class Super2d3dGraph
             ' The three alignment items share one handler and carry no other data. Their text and
             ' their index in this submenu are the only things that tell them apart.
             mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Align values to the left", "Alinear valores a la izquierda"), AddressOf Me.ContextMenu_DataTableAlignment_Click)
-            mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Align values to the center", "Alinear valores a la derecha"), AddressOf Me.ContextMenu_DataTableAlignment_Click)
-            mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Align values to the right", "Alinear valores al centro"), AddressOf Me.ContextMenu_DataTableAlignment_Click)
+            mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Align values to the center", "Alinear valores al centro"), AddressOf Me.ContextMenu_DataTableAlignment_Click)
+            mnu.MenuItems.Add(IIf(m_BultInDialogLanguage = LANGUAGE.LANG_ENGLISH, "Align values to the right", "Alinear valores a la derecha"), AddressOf Me.ContextMenu_DataTableAlignment_Click)
             .MenuItems.Add(mnu)
 
             ' Leyenda
