@@ -19,6 +19,7 @@ Partial Public Class Super2D3dGraph
 			Dim canvasWidth As Integer = m_surface.Width * 72 / m_lngResolution
 			Dim canvasHeight As Integer = m_surface.Height * 72 / m_lngResolution
 			g = Graphics.FromImage(m_surface)
+			Try
 			g.PageUnit = GraphicsUnit.Point
 			g.SmoothingMode = m_Quality
 			Select Case m_Quality
@@ -54,8 +55,11 @@ Partial Public Class Super2D3dGraph
 			' reaching this point takes the single-chart branch instead of compositing again.
 			If m_Charts.Count > 1 And Not (m_blnCompositing) Then
 				m_blnCompositing = True
-				m_RefreshComposite()
-				m_blnCompositing = False
+				Try
+					m_RefreshComposite()
+				Finally
+					m_blnCompositing = False
+				End Try
 			Else
 				If IsArray(m_arrSeries) Then
 					If m_blnLegend Then
@@ -86,7 +90,7 @@ Partial Public Class Super2D3dGraph
 
 					If m_blnLegend Then
 						Select Case m_LegendAlignment
-							Case STYLEALIGNMENT.STYLEALIGNMENT_TOP_CENTER : toWork = New Rectangle(toWork.Left, toWork.Top + m_intLegendHeight + 10, toWork.Width, toWork.Height - m_intLegendHeight)
+							Case STYLEALIGNMENT.STYLEALIGNMENT_TOP_CENTER : toWork = New Rectangle(toWork.Left, toWork.Top + m_intLegendHeight + 10, toWork.Width, toWork.Height - m_intLegendHeight - 10)
 							Case STYLEALIGNMENT.STYLEALIGNMENT_BOTTOM_CENTER : toWork = New Rectangle(toWork.Left, toWork.Top, toWork.Width, toWork.Height - m_intLegendHeight - 10)
 							Case STYLEALIGNMENT.STYLEALIGNMENT_MIDDLE_RIGHT, STYLEALIGNMENT.STYLEALIGNMENT_TOP_RIGHT : toWork = New Rectangle(toWork.Left, toWork.Top, toWork.Width - intLegendWidth, toWork.Height)
 							Case STYLEALIGNMENT.STYLEALIGNMENT_MIDDLE_LEFT, STYLEALIGNMENT.STYLEALIGNMENT_TOP_LEFT : toWork = New Rectangle(toWork.Left + intLegendWidth, toWork.Top, toWork.Width - intLegendWidth, toWork.Height)
@@ -122,24 +126,24 @@ Partial Public Class Super2D3dGraph
 									toDraw = New Rectangle(canvasWidth - intLegendWidth - 10, canvasHeight - (m_intLegendHeight * lngNumCaptions) - 70, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
 									m_DrawLegendVertical(toDraw)
 								Case STYLEALIGNMENT.STYLEALIGNMENT_BOTTOM_LEFT
-									toDraw = New Rectangle(Me.Left, canvasHeight - (m_intLegendHeight * lngNumCaptions) - 70, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
+									toDraw = New Rectangle(0, canvasHeight - (m_intLegendHeight * lngNumCaptions) - 70, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
 									m_DrawLegendVertical(toDraw)
 								Case STYLEALIGNMENT.STYLEALIGNMENT_MIDDLE_LEFT
-									toDraw = New Rectangle(Me.Left, lngTopLegend, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
+									toDraw = New Rectangle(0, lngTopLegend, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
 									m_DrawLegendVertical(toDraw)
 								Case STYLEALIGNMENT.STYLEALIGNMENT_TOP_LEFT
-									toDraw = New Rectangle(Me.Left, 10, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
+									toDraw = New Rectangle(0, 10, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
 									m_DrawLegendVertical(toDraw)
 								Case STYLEALIGNMENT.STYLEALIGNMENT_TOP_RIGHT
 									toDraw = New Rectangle(canvasWidth - intLegendWidth - 10, 10, intLegendWidth, m_intLegendHeight * lngNumCaptions + 60)
 									m_DrawLegendVertical(toDraw)
 								Case STYLEALIGNMENT.STYLEALIGNMENT_TOP_CENTER
-									toDraw = New Rectangle(Me.Left, 30, canvasWidth, m_intLegendHeight)
+									toDraw = New Rectangle(0, 30, canvasWidth, m_intLegendHeight)
 									m_DrawLegendHorizontal(toDraw)
 								Case STYLEALIGNMENT.STYLEALIGNMENT_BOTTOM_CENTER
 									' intHeight is 0 when there is no data table, so the legend
 									' then sits directly above the bottom margin area.
-									toDraw = New Rectangle(Me.Left, canvasHeight - intHeight - m_intLegendHeight - 25, canvasWidth, m_intLegendHeight)
+									toDraw = New Rectangle(0, canvasHeight - intHeight - m_intLegendHeight - 25, canvasWidth, m_intLegendHeight)
 									m_DrawLegendHorizontal(toDraw)
 							End Select
 						End If
@@ -156,7 +160,7 @@ Partial Public Class Super2D3dGraph
 				Dim fntFont As New Font(m_ValuesFont, Drawing.FontStyle.Bold + Drawing.FontStyle.Italic)
 				Dim sz As SizeF = _g.MeasureString(strText, fntFont)
 				Dim lngWidth As Integer = sz.Width, lngHeight As Integer = sz.Height
-				' This shifts the stored m_caption itself, not a local copy.
+				' This shifts the stored m_caption itself, not a local copy; it is restored after drawing.
 				m_caption.Y -= 11
 				' The seven points form a box with a pointer on its left edge. For example, with a
 				' text height of 12, the tip is at (X-6, Y+9) and the pointer base spans Y+6 to
@@ -179,6 +183,7 @@ Partial Public Class Super2D3dGraph
 				_g.FillPolygon(New SolidBrush(m_HotSpotBackColor), pts)
 				_g.DrawPolygon(New Pen(m_BorderColor), pts)
 				_g.DrawString(strText, fntFont, New SolidBrush(m_HotSpotColor), m_caption.X + 5, m_caption.Y + 3)
+				m_caption.Y += 11
 			End If
 
 			If Not (m_blnCompositeMode) Then
@@ -213,7 +218,9 @@ Partial Public Class Super2D3dGraph
 				Me.Invalidate()
 				RaiseEvent AfterPaint(g)
 			End If
+			Finally
 			g.Dispose()
+			End Try
 		Catch ex As ApplicationException
 			MessageBox.Show(ex.ToString)
 		End Try
