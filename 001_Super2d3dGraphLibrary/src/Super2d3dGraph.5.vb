@@ -115,6 +115,7 @@ Partial Public Class Super2d3dGraph
     Public Function CreatePDF_ReportSheet(ByVal margin As Integer) As Byte()
         'Grafic card with table clone
         Dim GraphToPrint As Super2d3dGraph = Me.Clone
+        Try
         With GraphToPrint
             ' Turns off automatic redraws on the clone, so each of the following settings does not
             ' trigger its own render.
@@ -131,6 +132,9 @@ Partial Public Class Super2d3dGraph
 
             Return m_CreatePDF(GraphToPrint.Image, STYLE_ORIENTATION.ORIENTATION_PORTRAIT, margin, False)
         End With
+        Finally
+            GraphToPrint.Dispose()
+        End Try
     End Function
     ''' <summary>
     ''' Exports the image currently shown by this control, without re-rendering it.
