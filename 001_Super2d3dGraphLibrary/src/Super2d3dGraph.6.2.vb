@@ -317,18 +317,24 @@ Partial Public Class Super2D3dGraph
                         Dim r4 As Rectangle
                         ' An integer copy of the cell is needed for the 2-pixel border.
                         r4 = New Rectangle(rf.Left, rf.Top, rf.Width, rf.Height)
-                        _g.FillRectangle(New SolidBrush(Color.Yellow), rf)
-                        objFont = New Font(m_DataTableFont, FontStyle.Bold)
-                        _g.DrawString(s, objFont, New SolidBrush(Color.Blue), rf, objString)
-                        _g.DrawRectangle(New Pen(Color.Black, 2), r4)
+                        Using objFill As New SolidBrush(Color.Yellow), objText As New SolidBrush(Color.Blue), objPen As New Pen(Color.Black, 2)
+                            _g.FillRectangle(objFill, rf)
+                            objFont = New Font(m_DataTableFont, FontStyle.Bold)
+                            _g.DrawString(s, objFont, objText, rf, objString)
+                            objFont.Dispose()
+                            _g.DrawRectangle(objPen, r4)
+                        End Using
 
                     ElseIf vDouble = c.SeriesMinY And c.MarkLowest Then
                         Dim r4 As Rectangle
                         r4 = New Rectangle(rf.Left, rf.Top, rf.Width, rf.Height)
-                        _g.FillRectangle(New SolidBrush(Color.Red), rf)
-                        objFont = New Font(m_DataTableFont, FontStyle.Bold)
-                        _g.DrawString(s, objFont, New SolidBrush(Color.Yellow), rf, objString)
-                        _g.DrawRectangle(New Pen(Color.Black, 2), r4)
+                        Using objFill As New SolidBrush(Color.Red), objText As New SolidBrush(Color.Yellow), objPen As New Pen(Color.Black, 2)
+                            _g.FillRectangle(objFill, rf)
+                            objFont = New Font(m_DataTableFont, FontStyle.Bold)
+                            _g.DrawString(s, objFont, objText, rf, objString)
+                            objFont.Dispose()
+                            _g.DrawRectangle(objPen, r4)
+                        End Using
                     Else
                         _g.DrawString(s, m_DataTableFont, _
                                 New SolidBrush(m_DataTableColor), rf, objString)
@@ -381,6 +387,8 @@ Partial Public Class Super2D3dGraph
             b.WrapMode = WrapMode.Clamp
 
             _g.FillBlurredPath(b, p)
+            b.Dispose()
+            p.Dispose()
         Else
             _g.FillRectangle(New LinearGradientBrush(r, c1, c2, LinearGradientMode.Vertical), r)
         End If
@@ -445,6 +453,7 @@ Partial Public Class Super2D3dGraph
                         End If
                         x += sngColumnWidth
                     Catch ex As Exception
+                        x += sngColumnWidth
                     End Try
                 End While
             Next
@@ -493,6 +502,7 @@ Partial Public Class Super2D3dGraph
 
                     x += sngColumnWidth
                 Catch ex As Exception
+                    x += sngColumnWidth
                 End Try
             End While
         Next
