@@ -649,8 +649,9 @@ Partial Public Class Super2d3dGraph
         ' GetHbitmap creates a new GDI bitmap on every paint. It is freed with DeleteObject after
         ' the copy so handles do not pile up.
         Dim hbitmp2 As IntPtr = sourceBitmap.GetHbitmap()
-        SelectObject(hdc2, hbitmp2)
+        Dim hbitmpOld As IntPtr = SelectObject(hdc2, hbitmp2)
         BitBlt(hdc, 0, 0, Me.Width, Me.Height, hdc2, 0, 0, &HCC0020)
+        SelectObject(hdc2, hbitmpOld)
         DeleteObject(hbitmp2)
         ' The device contexts are released in reverse order of acquisition. Neither Graphics
         ' object may be drawn on while its HDC is held.
