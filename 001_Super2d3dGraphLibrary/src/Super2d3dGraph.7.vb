@@ -155,6 +155,7 @@ Partial Public Class Super2d3dGraph
         Dim noPointsInSeries As Integer
         Dim i1 As Integer
         Dim i2 As Integer
+        Dim iSrc As Integer
         Try
             ReDim m_arrSeriesAcum(UBound(Me.m_arrSeries))
             If Not IsNumeric(Me.m_arrSeries(0)(0)(0)) Then Exit Sub
@@ -168,7 +169,11 @@ Partial Public Class Super2d3dGraph
             noPointsInSeries = Me.m_arrSeries(0).Count
 
             ReDim m_arrDblSeries(noSeries - 1)
+            iSrc = -1
             For i1 = 0 To noSeries - 1
+                Do
+                    iSrc += 1
+                Loop While Me.m_arrSeries(iSrc).Count = 0
                 ReDim m_arrDblSeries(i1)(noPointsInSeries - 1)
 
                 Dim x As Double
@@ -176,15 +181,15 @@ Partial Public Class Super2d3dGraph
                 Dim z As Double
 
                 For i2 = 0 To noPointsInSeries - 1
-                    x = CDbl((y = z) = 0)
+                    x = 0 : y = 0 : z = 0
                     ' A point with fewer than three coordinates is swallowed here and keeps
                     ' whatever x, y and z already held.
                     Try
 
-                        If Me.m_arrSeries(i1) IsNot Nothing AndAlso Me.m_arrSeries(i1).Count > i2 Then
-                            x = Me.m_arrSeries(i1)(i2)(0)
-                            y = Me.m_arrSeries(i1)(i2)(1)
-                            z = Me.m_arrSeries(i1)(i2)(2)
+                        If Me.m_arrSeries(iSrc) IsNot Nothing AndAlso Me.m_arrSeries(iSrc).Count > i2 Then
+                            x = Me.m_arrSeries(iSrc)(i2)(0)
+                            y = Me.m_arrSeries(iSrc)(i2)(1)
+                            z = Me.m_arrSeries(iSrc)(i2)(2)
                         End If
 
                     Catch ex As Exception
@@ -220,7 +225,11 @@ Partial Public Class Super2d3dGraph
             ReDim m_dblSeriesRangeSumX(UBound(Me.m_arrSeries))
             ReDim m_dblSeriesRangeSumY(UBound(Me.m_arrSeries))
             ReDim m_dblSeriesRangeSumZ(UBound(Me.m_arrSeries))
+            iSrc = -1
             For i1 = 0 To noSeries - 1
+                Do
+                    iSrc += 1
+                Loop While Me.m_arrSeries(iSrc).Count = 0
                 For i2 = 0 To noPointsInSeries - 1
                     valueX = m_arrDblSeries(i1)(i2)(0)
                     valueY = m_arrDblSeries(i1)(i2)(1)
@@ -228,15 +237,15 @@ Partial Public Class Super2d3dGraph
 
                     If valueX > Me.m_dblSeriesMaxX Then Me.m_dblSeriesMaxX = valueX
                     If valueX < Me.m_dblSeriesMinX Then Me.m_dblSeriesMinX = valueX
-                    Me.m_dblSeriesRangeSumX(i1) += Math.Abs(valueX)
+                    Me.m_dblSeriesRangeSumX(iSrc) += Math.Abs(valueX)
 
                     If valueY > Me.m_dblSeriesMaxY Then Me.m_dblSeriesMaxY = valueY
                     If valueY < Me.m_dblSeriesMinY Then Me.m_dblSeriesMinY = valueY
-                    Me.m_dblSeriesRangeSumY(i1) += Math.Abs(valueY)
+                    Me.m_dblSeriesRangeSumY(iSrc) += Math.Abs(valueY)
 
                     If valueZ > Me.m_dblSeriesMaxZ Then Me.m_dblSeriesMaxZ = valueZ
                     If valueZ < Me.m_dblSeriesMinZ Then Me.m_dblSeriesMinZ = valueZ
-                    Me.m_dblSeriesRangeSumZ(i1) += Math.Abs(valueZ)
+                    Me.m_dblSeriesRangeSumZ(iSrc) += Math.Abs(valueZ)
                 Next
             Next
 
