@@ -92,6 +92,7 @@ Partial Public Class Super2D3dGraph
                         sngLeft += dblColX
                     Catch ex As Exception
                         MessageBox.Show(ex.ToString())
+                        sngLeft += dblColX
                     End Try
                 End While
             Next
@@ -122,10 +123,12 @@ Partial Public Class Super2D3dGraph
                     End If
 
                     ' Draw Central Line
-                    _g.DrawLine(New Pen(Color.Black, 2), CInt(CSng(rectValues.Left + (rectValues.Width / 2))), CInt(CSng(lngZero - lngLow)), _
-                            CInt(CSng(rectValues.Left + (rectValues.Width / 2))), CInt(CSng(lngZero - lngHigh)))
-                    _g.FillRectangle(New LinearGradientBrush(rectValues, col1B, col1, LinearGradientMode.Vertical), rectValues)
-                    _g.DrawRectangle(New Pen(Color.Black, 2), rectValues)
+                    Using pnBlack As New Pen(Color.Black, 2), brBody As New LinearGradientBrush(rectValues, col1B, col1, LinearGradientMode.Vertical)
+                        _g.DrawLine(pnBlack, CInt(CSng(rectValues.Left + (rectValues.Width / 2))), CInt(CSng(lngZero - lngLow)), _
+                                CInt(CSng(rectValues.Left + (rectValues.Width / 2))), CInt(CSng(lngZero - lngHigh)))
+                        _g.FillRectangle(brBody, rectValues)
+                        _g.DrawRectangle(pnBlack, rectValues)
+                    End Using
                     ' Captions are recorded in m_vcc, not drawn here, whenever either values or
                     ' hot spots are switched on.
                     If (m_blnShowValues Or m_blnHotSpots) Then
@@ -154,6 +157,7 @@ Partial Public Class Super2D3dGraph
                     sngLeft += dblColX
                 Catch ex As Exception
                     MessageBox.Show(ex.ToString())
+                    sngLeft += dblColX
                 End Try
             End While
         Next
@@ -198,10 +202,12 @@ Partial Public Class Super2D3dGraph
                     lngLow = CLng((((objXs.Current(0) - m_dblSeriesMinY) / m_dblSeriesRangeY) * r.Height) - ((m_dblSeriesMiddleY / m_dblSeriesRangeY) * r.Height))
                     lngHigh = CLng((((objXs.Current(1) - m_dblSeriesMinY) / m_dblSeriesRangeY) * r.Height) - ((m_dblSeriesMiddleY / m_dblSeriesRangeY) * r.Height))
                     lngClose = CLng((((objXs.Current(2) - m_dblSeriesMinY) / m_dblSeriesRangeY) * r.Height) - ((m_dblSeriesMiddleY / m_dblSeriesRangeY) * r.Height))
-                    _g.DrawLine(New Pen(Me.m_arrSeriesColor(CInt(lngX)), 2), CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngLow)), CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngHigh)))
-                    ' The close tick runs right from the bar centre to two thirds of the bar
-                    ' width. With a 30-pixel bar that is from 15 to 20.
-                    _g.DrawLine(New Pen(Me.m_arrSeriesColor(CInt(lngX)), 2), CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngClose)), CInt(CSng(sngLeft + (dblBarWidth / 1.5))), CInt(CSng(lngZero - lngClose)))
+                    Using pnSeries As New Pen(Me.m_arrSeriesColor(CInt(lngX)), 2)
+                        _g.DrawLine(pnSeries, CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngLow)), CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngHigh)))
+                        ' The close tick runs right from the bar centre to two thirds of the bar
+                        ' width. With a 30-pixel bar that is from 15 to 20.
+                        _g.DrawLine(pnSeries, CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngClose)), CInt(CSng(sngLeft + (dblBarWidth / 1.5))), CInt(CSng(lngZero - lngClose)))
+                    End Using
                     If (m_blnShowValues Or m_blnHotSpots) Then
                         ' The caption shows the close and sits 10 pixels below the low.
                         Call Me.m_vcc.AddCaption(New ValueCaption(CInt(sngLeft + (dblBarWidth / 2)), CInt(lngZero - lngLow + 10), objXs.Current(2), CInt(sngLeft + (dblBarWidth / 2)), CInt(lngZero - lngClose)))
@@ -243,6 +249,7 @@ Partial Public Class Super2D3dGraph
         ' vertical line
         pnVerticalLine = New Pen(Color.Black)
         pnVerticalLine.DashStyle = DashStyle.Dot
+        pnVerticalLine.Dispose()
 
         strFmt.Alignment = StringAlignment.Center
         strFmt.LineAlignment = StringAlignment.Center
@@ -256,7 +263,9 @@ Partial Public Class Super2D3dGraph
                     If (IsArray(objXs.Current) = False) Then Exit Sub
                     lngLow = CLng((((objXs.Current(0) - m_dblSeriesMinY) / m_dblSeriesRangeY) * r.Height) - ((m_dblSeriesMiddleY / m_dblSeriesRangeY) * r.Height))
                     lngHigh = CLng((((objXs.Current(1) - m_dblSeriesMinY) / m_dblSeriesRangeY) * r.Height) - ((m_dblSeriesMiddleY / m_dblSeriesRangeY) * r.Height))
-                    _g.DrawLine(New Pen(Me.m_arrSeriesColor(CInt(lngX)), 2), CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngLow)), CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngHigh)))
+                    Using pnSeries As New Pen(Me.m_arrSeriesColor(CInt(lngX)), 2)
+                        _g.DrawLine(pnSeries, CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngLow)), CInt(sngLeft + (dblBarWidth / 2)), CInt(CSng(lngZero - lngHigh)))
+                    End Using
                     If (m_blnShowValues Or m_blnHotSpots) Then
                         Call Me.m_vcc.AddCaption(New ValueCaption(CInt(sngLeft + (dblBarWidth / 2)), CInt(lngZero - lngHigh - 10), objXs.Current(1)))
                         Call Me.m_vcc.AddCaption(New ValueCaption(CInt(sngLeft + (dblBarWidth / 2)), CInt(lngZero - lngLow + 10), objXs.Current(0)))
