@@ -151,7 +151,7 @@ Partial Public Class Super2d3dGraph
 
     ' A point whose size does not match the style sets m_lngNumX to 0 and skips every other
     ' calculation, so the earlier min, max and totals stay as they were.
-    If GetValueDimensions(m_arrSeries(0)(0)) <> dim_value Then
+    If m_arrSeries(0).Count > 0 AndAlso GetValueDimensions(m_arrSeries(0)(0)) <> dim_value Then
       m_lngNumX = 0
       Exit Sub
     End If
@@ -416,10 +416,6 @@ Partial Public Class Super2d3dGraph
               ElseIf num > m_GaugesMin(j) Then
                 num -= m_GaugesMin(j)
               End If
-              If num > m_GaugesMax(j) Then
-                num = m_GaugesMax(j)
-              End If
-            Case SCALEMODE.SCALEMODE_AUTOMATIC_MIN_ZERO
               If num > m_GaugesMax(j) Then
                 num = m_GaugesMax(j)
               End If
