@@ -59,18 +59,18 @@ Partial Public Class Super2d3dGraph
                     ' element of each point's array.
                     If IsArray(m_arrSeries(0)(j - 1)) Then
                         For i = 1 To lngNumSeries
-                            If m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1))) IsNot Nothing Then
+                            If m_arrSeries(i - 1).Count >= j AndAlso m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1))) IsNot Nothing Then
                                 ' This compares magnitudes but stores the signed value, so -8 wins
                                 ' over 5. The first series is taken whenever it is not Nothing.
-                                If i = 1 Or Abs(dblTemp) < Abs(m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1)))) Then
+                                If dblTemp = Double.MinValue Or Abs(dblTemp) < Abs(m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1)))) Then
                                     dblTemp = m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1)))
                                 End If
                             End If
                         Next
                     Else
                         For i = 1 To lngNumSeries
-                            If m_arrSeries(i - 1)(j - 1) IsNot Nothing Then
-                                If i = 1 Or dblTemp < Abs(m_arrSeries(i - 1)(j - 1)) Then
+                            If m_arrSeries(i - 1).Count >= j AndAlso m_arrSeries(i - 1)(j - 1) IsNot Nothing Then
+                                If dblTemp = Double.MinValue Or Abs(dblTemp) < Abs(m_arrSeries(i - 1)(j - 1)) Then
                                     dblTemp = m_arrSeries(i - 1)(j - 1)
                                 End If
                             End If
@@ -90,7 +90,7 @@ Partial Public Class Super2d3dGraph
                     dblSum = Double.MinValue
                     If IsArray(m_arrSeries(0)(j - 1)) Then
                         For i = 1 To lngNumSeries
-                            If m_arrSeries(i - 1).Count >= i Then
+                            If m_arrSeries(i - 1).Count >= j Then
                                 'If datetime on x axis we can't use m_arrSeries(i - 1)(j - 1) unless this element is an array
                                 If m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1))) IsNot Nothing Then
                                     If dblSum = Double.MinValue Then
@@ -102,7 +102,7 @@ Partial Public Class Super2d3dGraph
                         Next
                     Else
                         For i = 1 To lngNumSeries
-                            If m_arrSeries(i - 1)(j - 1) IsNot Nothing Then
+                            If m_arrSeries(i - 1).Count >= j AndAlso m_arrSeries(i - 1)(j - 1) IsNot Nothing Then
                                 If dblSum = Double.MinValue Then
                                     dblSum = 0
                                 End If
@@ -128,21 +128,20 @@ Partial Public Class Super2d3dGraph
                 For j = 2 To lngMaxPoints - 1
                     i = 0
                     m_arrCalculation(j - 1) = 0
-                    ' The checks are nested, so a point keeps a value only when its left neighbour
-                    ' has one. It adds itself only then, and its right neighbour only when both
-                    ' others exist. Raw 3, 6, 9 give a middle of 6. A missing left neighbour
-                    ' yields Double.MinValue even if the point itself has data.
+                    ' The point and each neighbour that has a value are added and counted.
+                    ' Raw 3, 6, 9 give a middle of 6. Only when all three are missing is the
+                    ' result Double.MinValue.
                     If arrRawCalculation(j - 2) > Double.MinValue Then
                         m_arrCalculation(j - 1) = m_arrCalculation(j - 1) + arrRawCalculation(j - 2)
                         i = i + 1
-                        If arrRawCalculation(j - 1) > Double.MinValue Then
-                            m_arrCalculation(j - 1) = m_arrCalculation(j - 1) + arrRawCalculation(j - 1)
-                            i = i + 1
-                            If arrRawCalculation(j) > Double.MinValue Then
-                                m_arrCalculation(j - 1) = m_arrCalculation(j - 1) + arrRawCalculation(j)
-                                i = i + 1
-                            End If
-                        End If
+                    End If
+                    If arrRawCalculation(j - 1) > Double.MinValue Then
+                        m_arrCalculation(j - 1) = m_arrCalculation(j - 1) + arrRawCalculation(j - 1)
+                        i = i + 1
+                    End If
+                    If arrRawCalculation(j) > Double.MinValue Then
+                        m_arrCalculation(j - 1) = m_arrCalculation(j - 1) + arrRawCalculation(j)
+                        i = i + 1
                     End If
                     If i > 0 Then
                         m_arrCalculation(j - 1) = m_arrCalculation(j - 1) / i
@@ -158,7 +157,7 @@ Partial Public Class Super2d3dGraph
                     dblTemp = Double.MinValue
                     If IsArray(m_arrSeries(0)(j - 1)) Then
                         For i = 1 To lngNumSeries
-                            If m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1))) IsNot Nothing Then
+                            If m_arrSeries(i - 1).Count >= j AndAlso m_arrSeries(i - 1)(j - 1)(UBound(m_arrSeries(i - 1)(j - 1))) IsNot Nothing Then
                                 If dblTemp = Double.MinValue Then
                                     dblTemp = 0
                                 End If
@@ -167,7 +166,7 @@ Partial Public Class Super2d3dGraph
                         Next
                     Else
                         For i = 1 To lngNumSeries
-                            If m_arrSeries(i - 1)(j - 1) IsNot Nothing Then
+                            If m_arrSeries(i - 1).Count >= j AndAlso m_arrSeries(i - 1)(j - 1) IsNot Nothing Then
                                 If dblTemp = Double.MinValue Then
                                     dblTemp = 0
                                 End If
@@ -243,7 +242,9 @@ Partial Public Class Super2d3dGraph
                         _g.g.DrawImage(m_BackgroundImage, rect)
                     End If
                 Case STYLEBACKGROUND.STYLEBACKGROUND_SOLID
-                    _g.FillRectangle(New System.Drawing.SolidBrush(m_BackColor), rect)
+                    Using br As New System.Drawing.SolidBrush(m_BackColor)
+                        _g.FillRectangle(br, rect)
+                    End Using
                 Case STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT
                     ' An amount of 0.01 barely shifts the base colour, so the gradient stays
                     ' subtle.
@@ -253,13 +254,17 @@ Partial Public Class Super2d3dGraph
                     ' is translucent.
                     startColor = Color.FromArgb(255, startColor.R, startColor.G, startColor.B)
                     endColor = Color.FromArgb(255, endColor.R, endColor.G, endColor.B)
-                    _g.FillRectangle(New System.Drawing.Drawing2D.LinearGradientBrush(rect, startColor, endColor, Drawing2D.LinearGradientMode.Vertical), rect)
+                    Using br As New System.Drawing.Drawing2D.LinearGradientBrush(rect, startColor, endColor, Drawing2D.LinearGradientMode.Vertical)
+                        _g.FillRectangle(br, rect)
+                    End Using
                 Case STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT_INVERTED
                     endColor = ControlPaint.Dark(m_BackColor, 0.01F)
                     startColor = ControlPaint.Light(m_BackColor, 0.01F)
                     startColor = Color.FromArgb(255, startColor.R, startColor.G, startColor.B)
                     endColor = Color.FromArgb(255, endColor.R, endColor.G, endColor.B)
-                    _g.FillRectangle(New System.Drawing.Drawing2D.LinearGradientBrush(rect, startColor, endColor, Drawing2D.LinearGradientMode.Vertical), rect)
+                    Using br As New System.Drawing.Drawing2D.LinearGradientBrush(rect, startColor, endColor, Drawing2D.LinearGradientMode.Vertical)
+                        _g.FillRectangle(br, rect)
+                    End Using
                 Case STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT_TUBULAR
                     endColor = ControlPaint.Dark(m_BackColor, 0.01F)
                     startColor = ControlPaint.Light(m_BackColor, 0.01F)
@@ -270,6 +275,7 @@ Partial Public Class Super2d3dGraph
                     ' the start colour at top and bottom.
                     lgb2.SetSigmaBellShape(0.5F)
                     _g.FillRectangle(lgb2, rect)
+                    lgb2.Dispose()
                 Case STYLEBACKGROUND.STYLEBACKGROUND_GRADIENT_TUBULAR_INVERTED
                     endColor = ControlPaint.Dark(m_BackColor, 0.01F)
                     startColor = ControlPaint.Light(m_BackColor, 0.01F)
@@ -280,6 +286,7 @@ Partial Public Class Super2d3dGraph
                     Dim lgb2 As Drawing2D.LinearGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(rect, endColor, startColor, Drawing2D.LinearGradientMode.Vertical)
                     lgb2.SetSigmaBellShape(0.5F)
                     _g.FillRectangle(lgb2, rect)
+                    lgb2.Dispose()
                 Case STYLEBACKGROUND.STYLEBACKGROUND_TRANSPARENT
                     ' Hiding and showing the control makes what lies behind it get redrawn, since
                     ' nothing is filled here.
@@ -297,7 +304,9 @@ Partial Public Class Super2d3dGraph
             rect = New Drawing.Rectangle(0, 0, Me.Width - 1, Me.Height - 1)
             ' The fill covers the whole control. Only a translucent colour lets earlier drawing
             ' show through.
-            _g.FillRectangle(New System.Drawing.SolidBrush(m_FrontLayerColor), rect)
+            Using br As New System.Drawing.SolidBrush(m_FrontLayerColor)
+                _g.FillRectangle(br, rect)
+            End Using
         End If
     End Sub
 
@@ -330,8 +339,8 @@ Partial Public Class Super2d3dGraph
             dblY = r.Top + dblDY / 2
         End If
 
-        ' -1 means no point has been drawn yet.
-        lngYPrevious = -1
+        ' Long.MinValue means no point has been drawn yet.
+        lngYPrevious = Long.MinValue
         For i = 0 To UBound(m_arrCalculation)
             ' An exception on one point only skips that point. The band step below is skipped with
             ' it.
@@ -340,7 +349,7 @@ Partial Public Class Super2d3dGraph
                     ' This is the pixel offset from the baseline at lngX. With min 0, range 100,
                     ' middle 0 and width 200, a value of 25 lands 50 px right of the baseline.
                     lngY = (m_arrCalculation(i) - m_dblSeriesMinY) / m_dblSeriesRangeY * r.Width - m_dblSeriesMiddleY / m_dblSeriesRangeY * r.Width
-                    If lngYPrevious <> -1 Then
+                    If lngYPrevious <> Long.MinValue Then
                         ' This joins the previous point, one band higher, to the current one. The
                         ' first drawn point only records its position.
                         _g.DrawLine(m_CalculationLineStyle, CSng(lngX + lngYPrevious), CSng(dblY - dblDY), CSng(lngX + lngY), CSng(dblY))
