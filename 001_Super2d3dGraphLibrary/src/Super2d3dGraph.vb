@@ -902,7 +902,9 @@ Partial Public Class Super2d3dGraph
         Dim cdiDialog As ColorDialog
         cdiDialog = New ColorDialog
         cdiDialog.FullOpen = True
-        cdiDialog.Color = Me.m_YAxisColor
+        If TypeOf Me.m_SurfaceBrushStyle Is SolidBrush Then
+            cdiDialog.Color = DirectCast(Me.m_SurfaceBrushStyle, SolidBrush).Color
+        End If
         If cdiDialog.ShowDialog = DialogResult.OK Then
             ' A new SolidBrush is created on each OK, and the chosen color becomes the surface
             ' brush.
