@@ -194,12 +194,14 @@ Imports System.ComponentModel
                         r = New Rectangle(CInt(avc.X_HotSpot - chart.PointSize / 2 - 1), CInt(avc.Y_HotSpot - chart.PointSize / 2 - 1), chart.PointSize + 2, chart.PointSize + 2)
                         Dim b As New SolidBrush(chart.HotSpotOutlineStyle.Color)
                         _g.FillRectangle(b, r)
+                        b.Dispose()
                         _g.DrawRectangle(m_penBlack, r)
 
                     Case STYLEPOINT.STYLEPOINT_CIRCLE_FILLED
                         r = New Rectangle(CInt(avc.X_HotSpot - chart.PointSize / 2 - 1), CInt(avc.Y_HotSpot - chart.PointSize / 2 - 1), chart.PointSize + 2, chart.PointSize + 2)
                         Dim b2 As New SolidBrush(chart.HotSpotOutlineStyle.Color)
                         _g.FillEllipse(b2, r)
+                        b2.Dispose()
                         _g.DrawEllipse(m_penBlack, r)
 
                     Case STYLEPOINT.STYLEPOINT_TRIANGLE_FILLED
@@ -209,12 +211,14 @@ Imports System.ComponentModel
                         pts(2) = New PointF(CSng(avc.X_HotSpot - chart.PointSize / 2), CSng(avc.Y_HotSpot + chart.PointSize / 2))
                         Dim b3 As New SolidBrush(chart.HotSpotOutlineStyle.Color)
                         _g.FillPolygon(b3, pts)
+                        b3.Dispose()
                         _g.DrawPolygon(m_penBlack, pts)
 
                     Case STYLEPOINT.STYLEPOINT_CIRCLE
                         r = New Rectangle(CInt(avc.X_HotSpot - chart.PointSize / 2 - 1), CInt(avc.Y_HotSpot - chart.PointSize / 2 - 1), chart.PointSize + 2, chart.PointSize + 2)
                         Dim p As New Pen(chart.HotSpotOutlineStyle.Color)
                         _g.DrawEllipse(p, r)
+                        p.Dispose()
 
                     Case STYLEPOINT.STYLEPOINT_TRIANGLE
                         Dim pts As PointF() = New PointF(2) {}
@@ -223,12 +227,14 @@ Imports System.ComponentModel
                         pts(2) = New PointF(CSng(avc.X_HotSpot - chart.PointSize / 2), CSng(avc.Y_HotSpot + chart.PointSize / 2))
                         Dim p As New Pen(chart.HotSpotOutlineStyle.Color)
                         _g.DrawPolygon(p, pts)
+                        p.Dispose()
 
                     Case STYLEPOINT.STYLEPOINT_SQUARE
 
                         r = New Rectangle(CInt(avc.X_HotSpot - chart.PointSize / 2 - 1), CInt(avc.Y_HotSpot - chart.PointSize / 2 - 1), chart.PointSize + 2, chart.PointSize + 2)
                         Dim p As New Pen(chart.HotSpotOutlineStyle.Color)
                         _g.DrawRectangle(p, r)
+                        p.Dispose()
 
                 End Select
             End If
@@ -397,6 +403,7 @@ Imports System.ComponentModel
                     Next intI
                 End If
             Loop While blnContinueCollisionDetection And intM < 50
+            fnt.Dispose()
 
             'restore best placement:
             For intI = 0 To m_colVC.Count - 1
@@ -547,17 +554,23 @@ Imports System.ComponentModel
                 ' The shadow is the text drawn 1px right and down in the back color, before
                 ' the main text, so it shows behind it.
                 Dim rectShadow As RectangleF = New RectangleF(rect.Left + 1.0F, rect.Top + 1.0F, rect.Width, rect.Height)
-                _g.DrawString(s, fnt, New SolidBrush(sfBackColor), rectShadow, m_sf)
+                Using brShadow As New SolidBrush(sfBackColor)
+                    _g.DrawString(s, fnt, brShadow, rectShadow, m_sf)
+                End Using
             End If
 
-            _g.DrawString(s, fnt, New SolidBrush(sfTextColor), rect, m_sf)
+            Using brText As New SolidBrush(sfTextColor)
+                _g.DrawString(s, fnt, brText, rect, m_sf)
+            End Using
 
             ' blnD is set only in the vertical inside branch.
             If blnD Then
                 _g.ResetTransform()
             End If
+            fnt.Dispose()
 
         Next
+        bestVC.Dispose()
     End Sub
     'end render
 
