@@ -84,9 +84,11 @@ Partial Public Class AddinModule
     Try
       Dim myRange As Excel.Range = ExcelApp.Selection
       If myRange.Count <= 1 Then
-        ' Type 8 makes the box return a Range. Cancelling returns False, which fails this
-        ' assignment and exits through the Catch.
-        myRange = ExcelApp.InputBox("Select a data range", "Identify distribution", , , , , , 8)
+        ' Type 8 makes the box return a Range. Cancelling returns False, which ends the
+        ' handler without a message.
+        Dim inputResult As Object = ExcelApp.InputBox("Select a data range", "Identify distribution", , , , , , 8)
+        If TypeOf inputResult Is Boolean Then Exit Sub
+        myRange = inputResult
       End If
       ' Only numeric cells are counted, so the limit of 10000 applies to numbers and not to
       ' blanks or text.
@@ -106,10 +108,11 @@ Partial Public Class AddinModule
           If (lastColumn > myRange.Areas.Item(k).Columns.Count) Then lastColumn = myRange.Areas.Item(k).Columns.Count
           For i = 1 To lastRow
             For j = 1 To lastColumn
-              ' The displayed Text is read, so the number format decides which value is parsed.
-              If myRange.Areas.Item(k)(i, j).Text <> "" Then
-                If IsNumeric(myRange.Areas.Item(k)(i, j).Text) Then
-                  data.Add(CType(myRange.Areas.Item(k)(i, j).Text, Double))
+              ' The stored value is read, so the number format and column width do not change it.
+              Dim cellValue As Object = myRange.Areas.Item(k)(i, j).Value2
+              If cellValue IsNot Nothing Then
+                If TypeOf cellValue Is Double OrElse (TypeOf cellValue Is String AndAlso IsNumeric(cellValue)) Then
+                  data.Add(CDbl(cellValue))
                 End If
               End If
             Next
@@ -131,6 +134,7 @@ Partial Public Class AddinModule
         MsgBox("Not enough data to fit a distribution.", MsgBoxStyle.Information, My.Application.Info.Title)
       End If
     Catch ex As Exception
+      MsgBox(ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
     End Try
   End Sub
 #End Region

@@ -121,6 +121,13 @@ Public Class Range
         End Set
     End Property
 
+    ''' <summary>As Value: this stand-in holds no dates or currency, the values that only Value converts.</summary>
+    Public ReadOnly Property Value2 As Object
+        Get
+            Return Value
+        End Get
+    End Property
+
     Public Property Formula As Object
         Get
             Dim c = Sheet.Find(Row, Column)

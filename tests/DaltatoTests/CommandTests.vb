@@ -29,15 +29,17 @@ Public Class CommandTests
     <Fact>
     Public Sub IdentifyDistributionFitsTheSelectedNumbers()
         For i = 1 To 20
-            Sheet.Range("D" & i).Value = 100 + i * (i Mod 3)
+            Sheet.Range("D" & i).Value = 100.25 + i * (i Mod 3)
         Next
+        Sheet.Range("D1:D20").NumberFormat = "0"
         Sheet.Range("D1:D20").Select()
-        Dim count As Integer
+        Dim data As Double() = Nothing
         Click("Identify distribution", Sub(f)
-                                           count = CType(f, MonteCarlo.frmIddist).Data.Length
+                                           data = CType(f, MonteCarlo.frmIddist).Data.ToArray
                                            Press(f, "btnClose")
                                        End Sub)
-        Assert.Equal(20, count)
+        Assert.Equal(20, data.Length)
+        Assert.Equal(100.25 + 1, data(0))
     End Sub
 
     <Fact>
