@@ -78,6 +78,7 @@ Partial Public Class AddinModule
     Try
       Dim frm As New frmMCOptions(ExcelApp)
       frm.ShowDialog()
+      frm.Dispose()
     Catch
 
     End Try
@@ -102,8 +103,8 @@ Partial Public Class AddinModule
           MsgBox("Please specify the number of iterations for the simulation.", MsgBoxStyle.Information, My.Application.Info.Title)
         End If
       End If
-    Catch
-
+    Catch ex As Exception
+      MsgBox(ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
     End Try
   End Sub
 
@@ -114,6 +115,7 @@ Partial Public Class AddinModule
       frm.Version = String.Format("Version {0}", My.Application.Info.Version.ToString)
       frm.Copyright = My.Application.Info.Copyright
       frm.ShowDialog()
+      frm.Dispose()
     Catch
 
     End Try
@@ -142,8 +144,8 @@ Partial Public Class AddinModule
         MsgBox("This version of the software cannot be updated online.", MsgBoxStyle.Information, My.Application.Info.Title)
       End If
 
-    Catch
-
+    Catch ex As Exception
+      MsgBox(ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
     End Try
   End Sub
 
@@ -153,6 +155,7 @@ Partial Public Class AddinModule
       frm.Title = My.Application.Info.Title
       frm.Version = String.Format("Version {0}", My.Application.Info.Version.ToString)
       frm.ShowDialog()
+      frm.Dispose()
     Catch
 
     End Try
@@ -183,6 +186,7 @@ Partial Public Class AddinModule
         ' position.
         Dim frm As New MonteCarlo.frmMCOutput(Outputs, Output, outputPosition)
         frm.ShowDialog()
+        frm.Dispose()
       ElseIf ExcelApp.Selection.Count <= 100 Then
         Dim AllOutput As MCmain.OutputData = Nothing
         For Each Item As Object In ExcelApp.Selection
@@ -195,8 +199,9 @@ Partial Public Class AddinModule
         Next
         ' AllOutput holds the last formula cell processed, or Nothing when no selected cell had a
         ' formula.
-        Dim frm As New MonteCarlo.frmMCOutput(Outputs, AllOutput, Outputs.Count - 1)
+        Dim frm As New MonteCarlo.frmMCOutput(Outputs, AllOutput, If(outputPosition = -1, Outputs.Count - 1, outputPosition))
         frm.ShowDialog()
+        frm.Dispose()
       Else
         MsgBox("Please select the cell to add as output (maximum 100).", MsgBoxStyle.Information, My.Application.Info.Title)
       End If
