@@ -363,6 +363,8 @@ Partial Public Class AddinModule
                 End If
             End If
         Catch
+            MsgBox("Error while copying simulation data to the worksheet.", MsgBoxStyle.Information, My.Application.Info.Title)
+            ExitSimulationMode()
         End Try
     End Sub
 
