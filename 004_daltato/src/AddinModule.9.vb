@@ -31,8 +31,8 @@ Partial Public Class AddinModule
         Try
             Dim book As String = Address.Substring(1, Address.IndexOf("]") - 1)
             Dim sheet As String = Address.Substring(Address.IndexOf("]") + 1, Address.IndexOf("!") - Address.IndexOf("]") - 1)
-            Dim i As Integer = Integer.Parse(Address.Substring(Address.IndexOf("R") + 1, Address.IndexOf("C") - Address.IndexOf("R") - 1))
-            Dim j As Integer = Integer.Parse(Address.Substring(Address.IndexOf("C") + 1, Address.Length - Address.IndexOf("C") - 1))
+            Dim i As Integer = Integer.Parse(Address.Substring(Address.LastIndexOf("R") + 1, Address.LastIndexOf("C") - Address.LastIndexOf("R") - 1))
+            Dim j As Integer = Integer.Parse(Address.Substring(Address.LastIndexOf("C") + 1, Address.Length - Address.LastIndexOf("C") - 1))
             Dim name As String = Address
             Try
                 ' Falls back to a sheet-qualified A1 form, e.g. "Sheet1!$C$2".
