@@ -563,8 +563,9 @@ Public Class RandomNumbers
             If Data.Length > 0 Then
                 If Percentil = 0 Then
                     ' Picks an index from 0 to Length - 1 through DISCRETEUNIFORMRAND, so this
-                    ' draw also advances the shared generator.
-                    Return Data(DISCRETEUNIFORMRAND(0, Data.Length - 1))
+                    ' draw also advances the shared generator. A single value is returned without
+                    ' a draw.
+                    Return Data(If(Data.Length = 1, 0, DISCRETEUNIFORMRAND(0, Data.Length - 1)))
                 ElseIf IsNumeric(Percentil) Then
                     Dim nv As New Extreme.Statistics.NumericalVariable(Data)
                     ' GetPercentile here works on a 0 to 100 scale, so Percentil 0.9 is passed as
