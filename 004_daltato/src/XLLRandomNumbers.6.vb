@@ -21,15 +21,16 @@ Partial Public Class XLLRandomNumbers
                             ' macro's edits don't start a recalculation or event handlers while it
                             ' runs. Both settings are restored on success and on failure.
                             Dim originalMode As Excel.XlCalculation = refAddin.ExcelApp.Calculation
+                            Dim originalEvents As Boolean = refAddin.ExcelApp.EnableEvents
                             Try
                                 refAddin.ExcelApp.Calculation = Excel.XlCalculation.xlCalculationManual
                                 refAddin.ExcelApp.EnableEvents = False
                                 refAddin.ExcelApp.Application.Run(Name.ToString)
                                 refAddin.ExcelApp.Calculation = originalMode
-                                refAddin.ExcelApp.EnableEvents = True
+                                refAddin.ExcelApp.EnableEvents = originalEvents
                             Catch
                                 refAddin.ExcelApp.Calculation = originalMode
-                                refAddin.ExcelApp.EnableEvents = True
+                                refAddin.ExcelApp.EnableEvents = originalEvents
                                 Return ADXExcelError.ADXExcelErrorValue
                             End Try
                         End If
