@@ -167,6 +167,7 @@ Partial Public Class Super2d3dGraph
     ' Matching uses the series/item pair, not object identity. Any caption rendered for the same
     ' point counts as selected.
     For Each h As ValueCaption In m_ItemsSelected
+      If h Is Nothing Then Continue For
       ' Deberque de ser solo el mismo objeto (hotSpot), pero tambien es el mismo si esta en la misma serie/item
       ' Tonces puede ser cualquier objeto que sea render del punto
       If h.seriesIndex = hotSpot.seriesIndex And h.itemIndex = hotSpot.itemIndex Then
@@ -588,6 +589,7 @@ Partial Public Class Super2d3dGraph
 
       ' Saving into Memory Stream
       bmp.Save(mstGif, System.Drawing.Imaging.ImageFormat.Gif)
+      bmp.Dispose()
 
       ' Load bits into a Byte Arrays
       bit = mstGif.ToArray()
@@ -629,7 +631,8 @@ Partial Public Class Super2d3dGraph
 
     CreateAnimatedGIF = System.Drawing.Image.FromStream(mst)
 
-    bw.Close()
+    ' The image reads from mst for as long as it lives, so the stream stays open.
+    bw.Flush()
 
   End Function
 
