@@ -344,6 +344,7 @@ Partial Public Class Super2d3dGraph
     Private Sub ContextMenu_ExplodePie_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ValidateParameters()
         For Each vc As ValueCaption In m_ItemsSelected
+            If vc Is Nothing Then Continue For
             If m_arrItemsHighlight(vc.itemIndex) = "" Then
                 m_arrItemsHighlight(vc.itemIndex) = " "
             Else
@@ -563,6 +564,7 @@ Partial Public Class Super2d3dGraph
     Private Sub m_ItemsSelected_Change(ByVal op As Func(Of Double, Double, Double), ByVal dx As Double, ByVal dy As Double, ByVal xMinCap As Double, ByVal xMaxCap As Double, ByVal yMinCap As Double, ByVal yMaxCap As Double)
         Dim v As Object
         For Each vc As ValueCaption In m_ItemsSelected
+            If vc Is Nothing Then Continue For
             v = m_arrSeries(vc.seriesIndex)(vc.itemIndex)
             If IsArray(v) Then
                 v(0) = Math.Min(Math.Max(op(v(0), dx), xMinCap), xMaxCap)
