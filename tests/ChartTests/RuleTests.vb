@@ -64,6 +64,22 @@ Public Class DrawingRules
         c.RefreshChart()
         Assert.NotNull(c.m_vcc.GetByItemIndex(0, 0))
     End Sub
+
+    ''' <summary>A task given without its progress still takes its row, so the next task keeps its own.</summary>
+    <Fact>
+    Public Sub AGanttTaskWithoutProgressKeepsTheNextTasksInTheirRows()
+        Dim rowOfThird = Function(second As Object())
+                             Dim c As New Super2d3dGraph With {.Size = New Size(400, 300), .Style = STYLE2D3D.STYLE2D_GANTT, .XAxisNumericFormat = "d", .HotSpotsEnabled = True}
+                             Dim sf As New SeriesFactory
+                             sf.NewSerie()
+                             sf.AddTask(Date.Today, Date.Today.AddDays(1), 0.5)
+                             sf.AddTask(second)
+                             sf.AddTask(Date.Today.AddDays(1), Date.Today.AddDays(3), 0.5)
+                             sf.ApplyTo(c)
+                             Return c.m_vcc.GetByItemIndex(0, 2).RECT
+                         End Function
+        Assert.Equal(rowOfThird({Date.Today, Date.Today.AddDays(2), 0.5}), rowOfThird({Date.Today, Date.Today.AddDays(2)}))
+    End Sub
 End Class
 
 Public Class HitTestRules
@@ -155,6 +171,15 @@ Public Class DataSourceRules
         Dim sf As New SeriesFactory
         sf.AddDataFromSource(Grid, DATASOURCE_SCHEME.XZ_HEADERS_Y_CELLS)
         Assert.Equal({"1 1 5;3 3 5", "1 21 7;3 23 7"}, sf.Series.Select(Function(s) String.Join(";", s.Cast(Of Double()).Select(Function(p) String.Join(" ", p)))))
+    End Sub
+
+    <Fact>
+    Public Sub TooltipsAndColoursFollowSeriesSetAsAWhole()
+        Dim sf As New SeriesFactory
+        sf.Series = {New ArrayList From {1.0}, New ArrayList From {2.0, 3.0}}
+        sf.AddToolTip("a")
+        sf.ItemColor(Color.Red)
+        Assert.Equal({"$$", "$$"}, sf.ToolTips(1).Cast(Of String))
     End Sub
 
     <Fact>
