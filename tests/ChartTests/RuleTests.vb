@@ -65,6 +65,36 @@ Public Class DrawingRules
         Assert.NotNull(c.m_vcc.GetByItemIndex(0, 0))
     End Sub
 
+    <Fact>
+    Public Sub AResizedCompositeChartIsDrawnAgain()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {3, 5, 2})
+        c.ChartAdd(New TestChart(STYLE2D3D.STYLE2D_LINE, {1, 9, 1}))
+        c.RefreshChart()
+        c.Size = New Size(500, 350)
+        c.RefreshChart()
+        Assert.Equal(500, c.Image.Width)
+    End Sub
+
+    ''' <summary>A single item with set x dividers and rotated labels is drawn (a zero label stride hung it).</summary>
+    <Fact>
+    Public Sub RotatedLabelsOfASingleItemAreDrawn()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {5}) With {.ShowXAxis = True, .XAxisDividersCount = 2}
+        Assert.True(Threading.Tasks.Task.Run(Sub() c.XAxisLabelsRotated = True).Wait(10000))
+    End Sub
+
+    <Fact>
+    Public Sub EveryDateDividerGetsItsLabel()
+        Dim c As New Super2d3dGraph With {.Size = New Size(800, 600), .Style = STYLE2D3D.STYLE2D_XY_DATETIME, .XAxisNumericFormat = "yyyy-MM-dd", .ShowXAxis = True}
+        Dim sf As New SeriesFactory
+        sf.NewSerie()
+        For i = 0 To 4
+            sf.AddDateTimeValue(New Date(2020, 1, 1).AddDays(i), i + 1)
+        Next
+        sf.ApplyTo(c)
+        Dim svg = c.CreateSVG(True)
+        Assert.Equal(5, Enumerable.Range(0, 5).Count(Function(d) svg.Contains(">" & New Date(2020, 1, 1).AddDays(d).ToString("yyyy-MM-dd") & "<")))
+    End Sub
+
     ''' <summary>A task given without its progress still takes its row, so the next task keeps its own.</summary>
     <Fact>
     Public Sub AGanttTaskWithoutProgressKeepsTheNextTasksInTheirRows()
