@@ -18,18 +18,18 @@ Partial Public Class Super2d3dGraph
     Private Function m_CreatePDF(ByVal Image As Image, ByVal orientation As STYLE_ORIENTATION, ByVal margin As Integer, ByVal center As Boolean) As Byte()
 
         'Creazione di un nuovo documento
-        Dim document As New PDFExport.Pdf.PdfDocument()
+        Dim document As New PdfSharp.Pdf.PdfDocument()
         Dim width_ As Integer
         Dim height_ As Integer
         Dim margin_ As Integer
         'Creazione della pagina
-        Dim page As PDFExport.Pdf.PdfPage = document.AddPage()
+        Dim page As PdfSharp.Pdf.PdfPage = document.AddPage()
 
         ' PDFsharp's core build has no FromGdiPlusImage: the image goes in as a PNG stream.
         Dim imageStream As New System.IO.MemoryStream()
         Image.Save(imageStream, System.Drawing.Imaging.ImageFormat.Png)
-        Dim xImage As PDFExport.Drawing.XImage = PDFExport.Drawing.XImage.FromStream(imageStream)
-        Dim gfxPdf As PDFExport.Drawing.XGraphics = PDFExport.Drawing.XGraphics.FromPdfPage(page)
+        Dim xImage As PdfSharp.Drawing.XImage = PdfSharp.Drawing.XImage.FromStream(imageStream)
+        Dim gfxPdf As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(page)
 
         Dim left As Integer
 
