@@ -39,11 +39,11 @@ Partial Public Class Super2d3dGraph
         Else : bln = False
         End If
         If bln And item > 0 Then
-          If SelectionContains(serie - 1, item - 1) = False Then bln = False
+          If SelectionContains(serie, item - 1) = False Then bln = False
         Else : bln = False
         End If
         If bln And item < m_arrSeries(0).Count - 1 Then
-          If SelectionContains(serie - 1, item + 1) = False Then bln = False
+          If SelectionContains(serie, item + 1) = False Then bln = False
         Else : bln = False
         End If
 
@@ -629,6 +629,7 @@ Partial Public Class Super2d3dGraph
 
     Next
 
+    mst.Position = 0
     CreateAnimatedGIF = System.Drawing.Image.FromStream(mst)
 
     ' The image reads from mst for as long as it lives, so the stream stays open.

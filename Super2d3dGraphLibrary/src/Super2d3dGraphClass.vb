@@ -553,7 +553,7 @@ Partial Public Class Super2d3dGraph
                 For intX = 0 To UBound(m_arrDblSeries(intSeries))
                     'first pass
                     'bottom line
-                    ZOnNormLast = (fLast = Double.MinValue)
+                    If intX = 0 Then ZOnNormLast = Double.MinValue
 
                     intIndex += 1
 

@@ -50,6 +50,14 @@ Partial Public Class AddinModule
             Return Address
         End Try
     End Function
+    ''' <summary>
+    ''' The worksheet of a reference, found by the book and sheet of its R1C1 external address as in
+    ''' CheckNameLocal. The reference's SheetId is Excel's own identifier, not a position.
+    ''' </summary>
+    Friend Function SheetOf(ByVal ref As AddinExpress.MSO.ADXExcelRef) As Object
+        Dim Address As String = ref.ConvertToR1C1Style
+        Return ExcelApp.Workbooks(Address.Substring(1, Address.IndexOf("]") - 1)).Worksheets(Address.Substring(Address.IndexOf("]") + 1, Address.IndexOf("!") - Address.IndexOf("]") - 1))
+    End Function
 #End Region
     Private Sub AddinModule_AddinInitialize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.AddinInitialize
         Try

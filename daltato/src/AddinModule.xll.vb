@@ -109,12 +109,12 @@ Partial Public Class XLLRandomNumbers
               ' Interop Cells is one-based, while the reference's RowFirst and ColumnFirst are
               ' zero-based, so each gets one added. A cell with no defined name makes Name throw,
               ' which the catch below turns into the address.
-              cellInfo.CellName = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
+              cellInfo.CellName = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
             Catch ex As Exception
               cellInfo.CellName = cellAddress
             End Try
             Try
-              cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
+              cellInfo.NumberFormat = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
             Catch ex As Exception
               ' This fallback format is used when the cell's format cannot be read.
               cellInfo.NumberFormat = "0.000"
@@ -182,12 +182,12 @@ Partial Public Class XLLRandomNumbers
             Dim cellInfo As New CellInfoType
             cellInfo.Address = cellAddress
             Try
-              cellInfo.CellName = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
+              cellInfo.CellName = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
             Catch ex As Exception
               cellInfo.CellName = cellAddress
             End Try
             Try
-              cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
+              cellInfo.NumberFormat = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
             Catch ex As Exception
               cellInfo.NumberFormat = "0.000"
             End Try
@@ -243,12 +243,12 @@ Partial Public Class XLLRandomNumbers
             Dim cellInfo As New CellInfoType
             cellInfo.Address = cellAddress
             Try
-              cellInfo.CellName = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
+              cellInfo.CellName = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
             Catch ex As Exception
               cellInfo.CellName = cellAddress
             End Try
             Try
-              cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
+              cellInfo.NumberFormat = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
             Catch ex As Exception
               cellInfo.NumberFormat = "0.000"
             End Try
@@ -301,12 +301,12 @@ Partial Public Class XLLRandomNumbers
             Dim cellInfo As New CellInfoType
             cellInfo.Address = cellAddress
             Try
-              cellInfo.CellName = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
+              cellInfo.CellName = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
             Catch ex As Exception
               cellInfo.CellName = cellAddress
             End Try
             Try
-              cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
+              cellInfo.NumberFormat = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
             Catch ex As Exception
               cellInfo.NumberFormat = "0.000"
             End Try
@@ -359,12 +359,12 @@ Partial Public Class XLLRandomNumbers
             Dim cellInfo As New CellInfoType
             cellInfo.Address = cellAddress
             Try
-              cellInfo.CellName = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
+              cellInfo.CellName = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
             Catch ex As Exception
               cellInfo.CellName = cellAddress
             End Try
             Try
-              cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
+              cellInfo.NumberFormat = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
             Catch ex As Exception
               cellInfo.NumberFormat = "0.000"
             End Try
@@ -416,12 +416,12 @@ Partial Public Class XLLRandomNumbers
             Dim cellInfo As New CellInfoType
             cellInfo.Address = cellAddress
             Try
-              cellInfo.CellName = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
+              cellInfo.CellName = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).Name.NameLocal
             Catch ex As Exception
               cellInfo.CellName = cellAddress
             End Try
             Try
-              cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(_ref.SheetId + 1).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
+              cellInfo.NumberFormat = refAddin.SheetOf(_ref).cells(_ref.RowFirst + 1, _ref.ColumnFirst + 1).NumberFormat
             Catch ex As Exception
               cellInfo.NumberFormat = "0.000"
             End Try

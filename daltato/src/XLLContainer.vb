@@ -34,12 +34,12 @@ Partial Public Class XLLRandomNumbers
                             ' zero-based, while Excel's Worksheets and Cells collections are
                             ' one-based, hence the +1. Reading Name fails for a cell with no
                             ' defined name, so the address stands in as its label.
-                            tmpCell.CellName = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
+                            tmpCell.CellName = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
                         Catch
                             tmpCell.CellName = address
                         End Try
                         Try
-                            tmpCell.NumberFormat = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
+                            tmpCell.NumberFormat = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
                         Catch
                             ' If the cell's format cannot be read, three decimals are used
                             ' instead.
@@ -94,12 +94,12 @@ Partial Public Class XLLRandomNumbers
                         Dim tmpCell As New CellInfoType
                         tmpCell.Address = address
                         Try
-                            tmpCell.CellName = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
+                            tmpCell.CellName = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
                         Catch
                             tmpCell.CellName = address
                         End Try
                         Try
-                            tmpCell.NumberFormat = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
+                            tmpCell.NumberFormat = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
                         Catch
                             tmpCell.NumberFormat = "0.000"
                         End Try
@@ -141,12 +141,12 @@ Partial Public Class XLLRandomNumbers
                         Dim tmpCell As New CellInfoType
                         tmpCell.Address = address
                         Try
-                            tmpCell.CellName = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
+                            tmpCell.CellName = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
                         Catch
                             tmpCell.CellName = address
                         End Try
                         Try
-                            tmpCell.NumberFormat = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
+                            tmpCell.NumberFormat = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
                         Catch
                             tmpCell.NumberFormat = "0.000"
                         End Try
@@ -188,12 +188,12 @@ Partial Public Class XLLRandomNumbers
                         Dim tmpCell As New CellInfoType
                         tmpCell.Address = address
                         Try
-                            tmpCell.CellName = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
+                            tmpCell.CellName = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
                         Catch
                             tmpCell.CellName = address
                         End Try
                         Try
-                            tmpCell.NumberFormat = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
+                            tmpCell.NumberFormat = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
                         Catch
                             tmpCell.NumberFormat = "0.000"
                         End Try
@@ -234,12 +234,12 @@ Partial Public Class XLLRandomNumbers
                         Dim tmpCell As New CellInfoType
                         tmpCell.Address = address
                         Try
-                            tmpCell.CellName = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
+                            tmpCell.CellName = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
                         Catch
                             tmpCell.CellName = address
                         End Try
                         Try
-                            tmpCell.NumberFormat = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
+                            tmpCell.NumberFormat = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
                         Catch
                             tmpCell.NumberFormat = "0.000"
                         End Try
@@ -280,12 +280,12 @@ Partial Public Class XLLRandomNumbers
                         Dim tmpCell As New CellInfoType
                         tmpCell.Address = address
                         Try
-                            tmpCell.CellName = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
+                            tmpCell.CellName = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).Name.NameLocal
                         Catch
                             tmpCell.CellName = address
                         End Try
                         Try
-                            tmpCell.NumberFormat = refAddin.ExcelApp.Worksheets(refParam.SheetId + 1).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
+                            tmpCell.NumberFormat = refAddin.SheetOf(refParam).cells(refParam.RowFirst + 1, refParam.ColumnFirst + 1).NumberFormat
                         Catch
                             tmpCell.NumberFormat = "0.000"
                         End Try

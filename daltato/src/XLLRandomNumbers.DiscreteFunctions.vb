@@ -31,9 +31,9 @@ Partial Public Class XLLRandomNumbers
                         Dim CellInfoInstance As New CellInfoType
                         CellInfoInstance.Address = RangeR1C1
                         Try
-                            ' The code treats SheetId, RowFirst and ColumnFirst as zero-based.
-                            ' Worksheets and cells index from 1, hence the +1 on each.
-                            CellInfoInstance.CellName = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
+                            ' The code treats RowFirst and ColumnFirst as zero-based. Cells index
+                            ' from 1, hence the +1 on each.
+                            CellInfoInstance.CellName = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
                         Catch
                             ' When the name lookup fails, as for a cell with no defined name, the
                             ' address stands in for the name, so CellName is never left empty by a
@@ -41,7 +41,7 @@ Partial Public Class XLLRandomNumbers
                             CellInfoInstance.CellName = RangeR1C1
                         End Try
                         Try
-                            CellInfoInstance.NumberFormat = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
+                            CellInfoInstance.NumberFormat = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
                         Catch
                             ' When the number format cannot be read, a fixed three-decimal format
                             ' is stored instead.
@@ -94,12 +94,12 @@ Partial Public Class XLLRandomNumbers
                         Dim CellInfoInstance As New CellInfoType
                         CellInfoInstance.Address = RangeR1C1
                         Try
-                            CellInfoInstance.CellName = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
+                            CellInfoInstance.CellName = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
                         Catch
                             CellInfoInstance.CellName = RangeR1C1
                         End Try
                         Try
-                            CellInfoInstance.NumberFormat = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
+                            CellInfoInstance.NumberFormat = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
                         Catch
                             CellInfoInstance.NumberFormat = "0.000"
                         End Try
@@ -138,12 +138,12 @@ Partial Public Class XLLRandomNumbers
                         Dim CellInfoInstance As New CellInfoType
                         CellInfoInstance.Address = RangeR1C1
                         Try
-                            CellInfoInstance.CellName = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
+                            CellInfoInstance.CellName = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
                         Catch
                             CellInfoInstance.CellName = RangeR1C1
                         End Try
                         Try
-                            CellInfoInstance.NumberFormat = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
+                            CellInfoInstance.NumberFormat = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
                         Catch
                             CellInfoInstance.NumberFormat = "0.000"
                         End Try
@@ -182,12 +182,12 @@ Partial Public Class XLLRandomNumbers
                         Dim CellInfoInstance As New CellInfoType
                         CellInfoInstance.Address = RangeR1C1
                         Try
-                            CellInfoInstance.CellName = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
+                            CellInfoInstance.CellName = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
                         Catch
                             CellInfoInstance.CellName = RangeR1C1
                         End Try
                         Try
-                            CellInfoInstance.NumberFormat = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
+                            CellInfoInstance.NumberFormat = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
                         Catch
                             CellInfoInstance.NumberFormat = "0.000"
                         End Try
@@ -226,12 +226,12 @@ Partial Public Class XLLRandomNumbers
                         Dim CellInfoInstance As New CellInfoType
                         CellInfoInstance.Address = RangeR1C1
                         Try
-                            CellInfoInstance.CellName = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
+                            CellInfoInstance.CellName = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
                         Catch
                             CellInfoInstance.CellName = RangeR1C1
                         End Try
                         Try
-                            CellInfoInstance.NumberFormat = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
+                            CellInfoInstance.NumberFormat = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
                         Catch
                             CellInfoInstance.NumberFormat = "0.000"
                         End Try
@@ -270,12 +270,12 @@ Partial Public Class XLLRandomNumbers
                         Dim CellInfoInstance As New CellInfoType
                         CellInfoInstance.Address = RangeR1C1
                         Try
-                            CellInfoInstance.CellName = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
+                            CellInfoInstance.CellName = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).Name.NameLocal
                         Catch
                             CellInfoInstance.CellName = RangeR1C1
                         End Try
                         Try
-                            CellInfoInstance.NumberFormat = refAddin.ExcelApp.Worksheets(callingRange.SheetId + 1).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
+                            CellInfoInstance.NumberFormat = refAddin.SheetOf(callingRange).cells(callingRange.RowFirst + 1, callingRange.ColumnFirst + 1).NumberFormat
                         Catch
                             CellInfoInstance.NumberFormat = "0.000"
                         End Try

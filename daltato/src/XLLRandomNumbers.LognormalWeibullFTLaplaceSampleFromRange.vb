@@ -50,13 +50,13 @@ Partial Public Class XLLRandomNumbers
                         ' The caller's row and column are zero-based while Cells is one-based,
                         ' hence the + 1. Reading Name throws when the cell has no defined name,
                         ' and the catch falls back to the address.
-                        ncell.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                        ncell.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                     Catch
                         ncell.CellName = thisAddress
                     End Try
                     Try
                         ' This is a separate Try so a missing name does not lose the format.
-                        ncell.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                        ncell.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                     Catch
                         ' Used only when the caller's format cannot be read.
                         ncell.NumberFormat = "0.000"
@@ -130,12 +130,12 @@ Partial Public Class XLLRandomNumbers
                         Dim ncell As New XLLRandomNumbers.CellInfoType
                         ncell.Address = thisAddress
                         Try
-                            ncell.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                            ncell.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                         Catch
                             ncell.CellName = thisAddress
                         End Try
                         Try
-                            ncell.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                            ncell.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                         Catch
                             ncell.NumberFormat = "0.000"
                         End Try
@@ -191,12 +191,12 @@ Partial Public Class XLLRandomNumbers
                     Dim ncell As New XLLRandomNumbers.CellInfoType
                     ncell.Address = thisAddress
                     Try
-                        ncell.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                        ncell.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                     Catch
                         ncell.CellName = thisAddress
                     End Try
                     Try
-                        ncell.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                        ncell.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                     Catch
                         ncell.NumberFormat = "0.000"
                     End Try
@@ -241,12 +241,12 @@ Partial Public Class XLLRandomNumbers
                     Dim ncell As New XLLRandomNumbers.CellInfoType
                     ncell.Address = thisAddress
                     Try
-                        ncell.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                        ncell.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                     Catch
                         ncell.CellName = thisAddress
                     End Try
                     Try
-                        ncell.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                        ncell.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                     Catch
                         ncell.NumberFormat = "0.000"
                     End Try
@@ -292,12 +292,12 @@ Partial Public Class XLLRandomNumbers
                     Dim ncell As New XLLRandomNumbers.CellInfoType
                     ncell.Address = thisAddress
                     Try
-                        ncell.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                        ncell.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                     Catch
                         ncell.CellName = thisAddress
                     End Try
                     Try
-                        ncell.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                        ncell.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                     Catch
                         ncell.NumberFormat = "0.000"
                     End Try
@@ -345,12 +345,12 @@ Partial Public Class XLLRandomNumbers
                     Dim ncell As New XLLRandomNumbers.CellInfoType
                     ncell.Address = thisAddress
                     Try
-                        ncell.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                        ncell.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                     Catch
                         ncell.CellName = thisAddress
                     End Try
                     Try
-                        ncell.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                        ncell.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                     Catch
                         ncell.NumberFormat = "0.000"
                     End Try

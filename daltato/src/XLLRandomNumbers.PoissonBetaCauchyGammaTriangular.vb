@@ -32,12 +32,12 @@ Partial Public Class XLLRandomNumbers
                         ' into the one-based indexes that Worksheets and Cells expect. A cell with
                         ' no defined name makes this lookup throw, so the address stands in as its
                         ' name.
-                        cell.CellName = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
+                        cell.CellName = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
                     Catch
                         cell.CellName = address
                     End Try
                     Try
-                        cell.NumberFormat = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
+                        cell.NumberFormat = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
                     Catch
                         ' This is the format used when the cell's own format cannot be read.
                         cell.NumberFormat = "0.000"
@@ -80,12 +80,12 @@ Partial Public Class XLLRandomNumbers
                     Dim cell As New CellInfoType
                     cell.Address = address
                     Try
-                        cell.CellName = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
+                        cell.CellName = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
                     Catch
                         cell.CellName = address
                     End Try
                     Try
-                        cell.NumberFormat = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
+                        cell.NumberFormat = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
                     Catch
                         cell.NumberFormat = "0.000"
                     End Try
@@ -118,12 +118,12 @@ Partial Public Class XLLRandomNumbers
                     Dim cell As New CellInfoType
                     cell.Address = address
                     Try
-                        cell.CellName = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
+                        cell.CellName = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
                     Catch
                         cell.CellName = address
                     End Try
                     Try
-                        cell.NumberFormat = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
+                        cell.NumberFormat = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
                     Catch
                         cell.NumberFormat = "0.000"
                     End Try
@@ -156,12 +156,12 @@ Partial Public Class XLLRandomNumbers
                     Dim cell As New CellInfoType
                     cell.Address = address
                     Try
-                        cell.CellName = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
+                        cell.CellName = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
                     Catch
                         cell.CellName = address
                     End Try
                     Try
-                        cell.NumberFormat = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
+                        cell.NumberFormat = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
                     Catch
                         cell.NumberFormat = "0.000"
                     End Try
@@ -194,12 +194,12 @@ Partial Public Class XLLRandomNumbers
                     Dim cell As New CellInfoType
                     cell.Address = address
                     Try
-                        cell.CellName = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
+                        cell.CellName = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
                     Catch
                         cell.CellName = address
                     End Try
                     Try
-                        cell.NumberFormat = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
+                        cell.NumberFormat = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
                     Catch
                         cell.NumberFormat = "0.000"
                     End Try
@@ -232,12 +232,12 @@ Partial Public Class XLLRandomNumbers
                     Dim cell As New CellInfoType
                     cell.Address = address
                     Try
-                        cell.CellName = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
+                        cell.CellName = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).Name.NameLocal
                     Catch
                         cell.CellName = address
                     End Try
                     Try
-                        cell.NumberFormat = refAddin.ExcelApp.Worksheets(r.SheetId + 1).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
+                        cell.NumberFormat = refAddin.SheetOf(r).cells(r.RowFirst + 1, r.ColumnFirst + 1).NumberFormat
                     Catch
                         cell.NumberFormat = "0.000"
                     End Try

@@ -82,12 +82,12 @@ Partial Public Class XLLRandomNumbers
                                 ' Worksheets and cells are one-based, so each gets +1. If the cell
                                 ' has no defined name, Name throws and the R1C1 address is stored
                                 ' instead.
-                                cellInfo.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                                cellInfo.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                             Catch
                                 cellInfo.CellName = RAddress
                             End Try
                             Try
-                                cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                                cellInfo.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                             Catch
                                 cellInfo.NumberFormat = "0.000"
                             End Try
@@ -124,12 +124,12 @@ Partial Public Class XLLRandomNumbers
                         Dim cellInfo = New CellInfoType
                         cellInfo.Address = RAddress
                         Try
-                            cellInfo.CellName = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
+                            cellInfo.CellName = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).Name.NameLocal
                         Catch
                             cellInfo.CellName = RAddress
                         End Try
                         Try
-                            cellInfo.NumberFormat = refAddin.ExcelApp.Worksheets(caller.SheetId + 1).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
+                            cellInfo.NumberFormat = refAddin.SheetOf(caller).cells(caller.RowFirst + 1, caller.ColumnFirst + 1).NumberFormat
                         Catch
                             cellInfo.NumberFormat = "0.000"
                         End Try

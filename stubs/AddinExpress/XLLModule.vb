@@ -51,7 +51,7 @@ Public Class ADXExcelFunctionCategory
     Public ReadOnly Property FunctionDescriptors As New List(Of ADXExcelFunctionDescriptor)
 End Class
 
-''' <summary>A reference to cells: zero-based sheet index, rows and columns.</summary>
+''' <summary>A reference to cells: Excel's own identifier of the sheet (not its position), zero-based rows and columns.</summary>
 Public Class ADXExcelRef
     Private ReadOnly _book As String
     Private ReadOnly _sheet As String
@@ -128,7 +128,7 @@ Public Class ADXXLLModule
     Public Function CallWorksheetFunction(ByVal func As ADXExcelWorksheetFunction) As ADXExcelRef
         Dim cell As Excel.Range = _excel.Caller
         Dim sheet As Excel.Worksheet = cell.Worksheet
-        Return New ADXExcelRef(sheet.Parent.Name, sheet.Name, sheet.Index - 1, cell.Row - 1, cell.Row + cell.Rows.Count - 2, cell.Column - 1, cell.Column + cell.Columns.Count - 2)
+        Return New ADXExcelRef(sheet.Parent.Name, sheet.Name, sheet.GetHashCode(), cell.Row - 1, cell.Row + cell.Rows.Count - 2, cell.Column - 1, cell.Column + cell.Columns.Count - 2)
     End Function
 
     ''' <summary>

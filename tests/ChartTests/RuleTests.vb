@@ -59,6 +59,20 @@ Public Class DrawingRules
     End Sub
 
     <Fact>
+    Public Sub ASurfaceFaceIsColouredByItsFourCorners()
+        Dim c As New Super2d3dGraph With {.Size = New Size(400, 300), .Style = STYLE2D3D.STYLE3D_XYZ_SURFACE}
+        c.m_SurfaceGradientType = SURFACE_GRADIENT_TYPE.LIST_OF_COLORS_LINEAR_GRADIENT
+        c.m_arrSurfaceGradientColors.AddRange({Color.Red, Color.Red, Color.Red, Color.Lime, Color.Blue})
+        Dim sf As New SeriesFactory
+        sf.NewSerie() : sf.AddPoint(1, 0, 1) : sf.AddPoint(2, 10, 1) : sf.AddPoint(3, 10, 1)
+        sf.NewSerie() : sf.AddPoint(1, 10, 2) : sf.AddPoint(2, 10, 2) : sf.AddPoint(3, 10, 2)
+        sf.ApplyTo(c)
+        ' Only the face with all four corners at the top takes the top colour.
+        Dim img As Bitmap = c.Image
+        Assert.Contains(Color.Blue.ToArgb, Enumerable.Range(0, img.Width * img.Height).Select(Function(i) img.GetPixel(i Mod img.Width, i \ img.Width).ToArgb))
+    End Sub
+
+    <Fact>
     Public Sub A3DLineWithOnePointIsDrawn()
         Dim c As New TestChart(STYLE2D3D.STYLE3D_LINE, {5}) With {.ShowValues = True}
         c.RefreshChart()
@@ -171,6 +185,20 @@ Public Class SelectionRules
         c.SelectionAddItem(0, 2)
         c.SelectionOpMultiply(1, 4, 0, 0, 0, 10)
         Assert.Equal({4.0, 2, 10}, c.Values(0))
+    End Sub
+
+    <Fact>
+    Public Sub ReducingKeepsAPointWhoseFourNeighboursAreSelected()
+        Dim c As New TestChart(STYLE2D3D.STYLE2D_BAR, {1, 2, 3}, {4, 5, 6}, {7, 8, 9})
+        c.RefreshChart()
+        For Each without In {"", "1,0"}
+            For i = 0 To 8
+                If i \ 3 & "," & i Mod 3 <> without Then c.SelectionAddItem(i \ 3, i Mod 3)
+            Next
+            c.SelectionReduce()
+            Assert.Equal(If(without = "", "1,1", ""), String.Join(";", c.SelectionItems.Cast(Of ValueCaption).Select(Function(v) v.seriesIndex & "," & v.itemIndex)))
+            c.SelectionClear()
+        Next
     End Sub
 End Class
 

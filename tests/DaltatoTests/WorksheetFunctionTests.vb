@@ -52,7 +52,9 @@ Public Class WorksheetFunctionTests
     Public Sub RecordMode()
         XLLRandomNumbers.GenerateRandom = False
         XLLRandomNumbers.RecordCells = True
+        Sheet.Range("B2").NumberFormat = "0.0"
         Dim medians = Values()
+        Assert.Equal("0.0", XLLRandomNumbers.Cells(1).NumberFormat)
         Assert.Equal(Enumerable.Range(1, 34).Where(Function(r) r <> 33).Select(Function(r) "[Book1]Sheet1!R" & r & "C2"), XLLRandomNumbers.Cells.Select(Function(c) c.Address))
         Assert.Equal({"Macro1"}, XLLRandomNumbers.Macros)
         Assert.Equal({15.0, 10, 3, 3}, {medians(0), medians(1), medians(6), medians(22)})
